@@ -866,6 +866,17 @@ Public Class lstMasterCodeList
     End Sub
 
 
+    Private Sub lstMasterCodeList_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+        Try
+            ' Starts the drag from the grab point; MouseMove follows it until MouseUp.
+            allowCoolMove = True
+            myCoolPoint = New Point(e.X, e.Y)
+            Me.Cursor = Cursors.SizeAll
+        Catch ex As Exception
+            renriZaVariables.talderexErrorHandler(ex)
+        End Try
+    End Sub
+
     Private Sub lstMasterCodeList_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
         Try
             ' Moves by the pointer's offset from myCoolPoint: at (100, 50) with e at (30, 20) and

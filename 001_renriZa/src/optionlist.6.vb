@@ -52,10 +52,10 @@ Partial Public Class optionlist
                         ' Bank and Cash accounts share lookup type "04" and differ only in the
                         ' fldaccounttype filter.
                         mCri = "fldaccounttype='Bank'"
-                        Me.mName.Text = CType(talderexDbsTool.DataTool(mcode, True, "04", mCri, False, "CodeList", False, "MID"), String)
+                        Me.mName.Text = CType(talderexDbsTool.masterDetails(mcode, True, "04", mCri, False, "CodeList", False, "MID"), String)
                     Case "Cash".ToLower
                         mCri = "fldaccounttype='Cash'"
-                        Me.mName.Text = CType(talderexDbsTool.DataTool(mcode, True, "04", mCri, False, "CodeList", False, "MID"), String)
+                        Me.mName.Text = CType(talderexDbsTool.masterDetails(mcode, True, "04", mCri, False, "CodeList", False, "MID"), String)
                     Case "00", "01", "02", "03", "04", "05", "06", "07", "08", "09", _
                          "10", "11", "12", "13", "14", "15", "16", "37", "38", "65", _
                          "a1", "a2", "a3", "a4", "a5", "a6", "a7", "a8", "a9", "b1", _
@@ -63,7 +63,7 @@ Partial Public Class optionlist
                          "j7", "w1", "Ledger01".ToLower, "Ledger02".ToLower, "Ledger03".ToLower, _
                          "Ledger04".ToLower
                         ' The row's own type is passed as the lookup type, with no extra filter.
-                        Me.mName.Text = CType(talderexDbsTool.DataTool(mcode, True, mType, "", False, "CodeList", False, "MID"), String)
+                        Me.mName.Text = CType(talderexDbsTool.masterDetails(mcode, True, mType, "", False, "CodeList", False, "MID"), String)
                 End Select
             Catch ex As Exception
                 renriZaVariables.talderexErrorHandler(ex)
@@ -111,7 +111,7 @@ Partial Public Class optionlist
             Dim mType As String = dgvCurrent.Item(Me.dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value.ToString
             ' Only the first row of the returned table is used. A Nothing or empty result leaves
             ' the typed code and name unchanged.
-            Dim oTable As DataTable = CType(talderexDbsTool.DataTool(bCode, True, "05", "", True, "CodeListProduct", True, cmbCodeType.Text), DataTable)
+            Dim oTable As DataTable = CType(talderexDbsTool.masterDetails(bCode, True, "05", "", True, "CodeListProduct", True, cmbCodeType.Text), DataTable)
             If oTable IsNot Nothing Then
                 If oTable.Rows.Count > 0 Then
                     ' The matched reference id replaces what was typed in bCode, and the product

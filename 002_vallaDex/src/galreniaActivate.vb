@@ -20,6 +20,22 @@ Public Class galreniaActivate
     Private systemDetail, activateDetail As galreniaActivateItem
     Private WithEvents UDBcsClass As galreniaUDBClientServer
 
+    ''' <summary>
+    ''' Called by the main window through CreateInstance with the menu call, the user and the menu
+    ''' entry.
+    ''' </summary>
+    Public Sub New(ByVal mdiFrmCall() As String, ByVal userSpec As talderexRAFiles, ByVal menuSpec As talderexRAFiles)
+        InitializeComponent()
+        Me.mdiFrmCall = mdiFrmCall
+        Me.userSpec = userSpec
+        talderexGV = New renriZaVariables
+        sysD = New galreniaSystemPara
+        cPnl = New cPanelClass
+        galreniaIStyle = New galreniaInterfaceStyle
+        UDBcsClass = New galreniaUDBClientServer
+        UDBcsClass.initializeClientServer()
+    End Sub
+
 #Region "Activate"
 
     Private Sub btnSubmit_Click(sender As Object, e As EventArgs) Handles btnSubmit.Click
