@@ -44,4 +44,47 @@ Public Module TestSupport
         pump()
         Return renriZaVariables.mdiParentForm
     End Function
+
+    ''' <summary>
+    ''' Runs the action while a timer answers the modal dialogs it opens: message boxes are closed
+    ''' and their texts returned; any other dialog goes to the handler, which returns True once done.
+    ''' </summary>
+    Public Function answering(ByVal action As Action, Optional ByVal handler As Func(Of Form, Boolean) = Nothing) As List(Of String)
+        Dim messages As New List(Of String)
+        Dim handled As New HashSet(Of Form)
+        Dim ticker As New Timer With {.Interval = 100}
+        AddHandler ticker.Tick, Sub()
+                                    For Each dialog As Form In Application.OpenForms.Cast(Of Form).ToList
+                                        If Not dialog.Modal OrElse handled.Contains(dialog) Then Continue For
+                                        If dialog.GetType.Name = "MessageBoxForm" Then
+                                            messages.Add(CStr(field(dialog, "msgbox_text")))
+                                            handled.Add(dialog)
+                                            dialog.Close()
+                                        ElseIf handler IsNot Nothing AndAlso handler(dialog) Then
+                                            handled.Add(dialog)
+                                        End If
+                                    Next
+                                End Sub
+        ticker.Start()
+        Try
+            action()
+        Finally
+            ticker.Stop()
+            ticker.Dispose()
+        End Try
+        Return messages
+    End Function
+
+    ''' <summary>
+    ''' A handler that types the text into an InputBox and presses OK.
+    ''' </summary>
+    Public Function typing(ByVal text As String) As Func(Of Form, Boolean)
+        Return Function(dialog)
+                   Dim box = dialog.Controls.OfType(Of TextBox).FirstOrDefault
+                   If box Is Nothing Then Return False
+                   box.Text = text
+                   CType(dialog.AcceptButton, Button).PerformClick()
+                   Return True
+               End Function
+    End Function
 End Module
