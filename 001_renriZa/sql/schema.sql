@@ -463,6 +463,35 @@ INSERT INTO trn_42_journal (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
   ('4201-000001', '2026-01-15', '01', 'Posted', '01'),
   ('4201-000002', '2026-02-10', '01', 'Open', '01');
 
+-- posting (galreniaPosting.dll, menus 0030 0031 0035 6801 SR01 J001 6501): each journal row names the
+-- transaction it belongs to (mtno, "" for none; its first two characters are the type: 68 booking,
+-- SR serial, J0 service, the others general); posted rows are removed and a transaction with no
+-- rows left is marked Posted in its trn table. Account movements not yet posted: ledger the master
+-- code (01 customer, 02 supplier, 03 employee, 04 account), cod its id, dr and cr amounts.
+ALTER TABLE prd_05_pendingjournal ADD COLUMN mtno VARCHAR(20) NOT NULL DEFAULT '',
+  ADD COLUMN id INT NOT NULL AUTO_INCREMENT PRIMARY KEY;
+CREATE TABLE mst_00_pendingjournal (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  mtno VARCHAR(20) NOT NULL DEFAULT '',
+  ledger VARCHAR(2) NOT NULL,
+  cod VARCHAR(20) NOT NULL,
+  dr DECIMAL(18,2) NOT NULL DEFAULT 0,
+  cr DECIMAL(18,2) NOT NULL DEFAULT 0,
+  KEY pending_transaction (mtno)
+) ENGINE=InnoDB;
+INSERT INTO prd_05_pendingjournal (mtno, cod, store, unit, qin, qout) VALUES
+  ('2001-000002', '0501-000002', '0801-000001', 'BTL', 0, 4),
+  ('6801-000001', '0501-000003', '0801-000002', 'BAG', 0, 5),
+  ('SR01-000001', '0501-000001', '0801-000002', 'CTN', 1, 0),
+  ('SR01-000002', '0501-000002', '0801-000001', 'BTL', 2, 0);
+INSERT INTO mst_00_pendingjournal (mtno, ledger, cod, dr, cr) VALUES
+  ('2001-000002', '01', '0101-000001', 110, 0), ('2001-000002', '04', '0401-000005', 0, 110),
+  ('4001-000002', '04', '0401-000001', 500, 0), ('4001-000002', '01', '0101-000002', 0, 500),
+  ('4101-000002', '02', '0201-000001', 800, 0), ('4101-000002', '04', '0401-000002', 0, 800),
+  ('4201-000002', '03', '0301-000002', 150, 0), ('4201-000002', '04', '0401-000003', 0, 150),
+  ('6801-000001', '01', '0101-000003', 225, 0), ('6801-000001', '04', '0401-000005', 0, 225),
+  ('J001-000001', '01', '0101-000002', 300, 0), ('J001-000001', '04', '0401-000004', 0, 300);
+
 -- ================================================================ financial year database pre_2025
 USE `pre_2025`;
 
@@ -805,3 +834,32 @@ INSERT INTO trn_41_payment (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
 INSERT INTO trn_42_journal (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
   ('4201-000001', '2025-01-15', '01', 'Posted', '01'),
   ('4201-000002', '2025-02-10', '01', 'Open', '01');
+
+-- posting (galreniaPosting.dll, menus 0030 0031 0035 6801 SR01 J001 6501): each journal row names the
+-- transaction it belongs to (mtno, "" for none; its first two characters are the type: 68 booking,
+-- SR serial, J0 service, the others general); posted rows are removed and a transaction with no
+-- rows left is marked Posted in its trn table. Account movements not yet posted: ledger the master
+-- code (01 customer, 02 supplier, 03 employee, 04 account), cod its id, dr and cr amounts.
+ALTER TABLE prd_05_pendingjournal ADD COLUMN mtno VARCHAR(20) NOT NULL DEFAULT '',
+  ADD COLUMN id INT NOT NULL AUTO_INCREMENT PRIMARY KEY;
+CREATE TABLE mst_00_pendingjournal (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  mtno VARCHAR(20) NOT NULL DEFAULT '',
+  ledger VARCHAR(2) NOT NULL,
+  cod VARCHAR(20) NOT NULL,
+  dr DECIMAL(18,2) NOT NULL DEFAULT 0,
+  cr DECIMAL(18,2) NOT NULL DEFAULT 0,
+  KEY pending_transaction (mtno)
+) ENGINE=InnoDB;
+INSERT INTO prd_05_pendingjournal (mtno, cod, store, unit, qin, qout) VALUES
+  ('2001-000002', '0501-000002', '0801-000001', 'BTL', 0, 4),
+  ('6801-000001', '0501-000003', '0801-000002', 'BAG', 0, 5),
+  ('SR01-000001', '0501-000001', '0801-000002', 'CTN', 1, 0),
+  ('SR01-000002', '0501-000002', '0801-000001', 'BTL', 2, 0);
+INSERT INTO mst_00_pendingjournal (mtno, ledger, cod, dr, cr) VALUES
+  ('2001-000002', '01', '0101-000001', 110, 0), ('2001-000002', '04', '0401-000005', 0, 110),
+  ('4001-000002', '04', '0401-000001', 500, 0), ('4001-000002', '01', '0101-000002', 0, 500),
+  ('4101-000002', '02', '0201-000001', 800, 0), ('4101-000002', '04', '0401-000002', 0, 800),
+  ('4201-000002', '03', '0301-000002', 150, 0), ('4201-000002', '04', '0401-000003', 0, 150),
+  ('6801-000001', '01', '0101-000003', 225, 0), ('6801-000001', '04', '0401-000005', 0, 225),
+  ('J001-000001', '01', '0101-000002', 300, 0), ('J001-000001', '04', '0401-000004', 0, 300);

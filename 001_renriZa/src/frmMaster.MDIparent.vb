@@ -91,9 +91,6 @@ Partial Public Class talderexMdiParent
                                 tolog = talderexClassObject.GetMethod("spServicePost").Invoke(talderexObject, {"pcurrent"})
                             End If
                     End Select
-                    ' Only the posting jobs set e.Result. The backup, restore and execute-file
-                    ' jobs below finish with a Nothing result.
-                    e.Result = tolog
 
                 Case "0032", "0033", "0039" 'S - tools BackUp
                     talderexClassObject = talderexGV("6516", "galreniaToolsMethods")
@@ -122,6 +119,8 @@ Partial Public Class talderexMdiParent
                             tolog = talderexClassObject.GetMethod("talderexExecuteFile").Invoke(talderexObject, {generalStringVar})
                     End Select
             End Select
+            ' Every job's text becomes the status shown when the work completes.
+            e.Result = tolog
 
 
         Catch ex As Exception
@@ -153,7 +152,7 @@ Partial Public Class talderexMdiParent
         Try
             tsbPg.Value = 0
             pgText.Text = String.Empty
-            ' Nothing comes from the tools jobs or from a failed job, and both clear the status.
+            ' Nothing comes from a failed job, which clears the status.
             If Not e.Result Is Nothing Then
                 ' "TRUE" means the job succeeded with nothing to display. Any other text is shown
                 ' as the status.

@@ -327,7 +327,7 @@ Partial Public Class talderexMdiParent
                         ' If the image file cannot be loaded, the exception goes to the handler.
                         ' The docking, font, colours and click handler below are then never
                         ' applied to this button.
-                        .Image = Image.FromFile(talderexGV.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\expand.gif")
+                        .Image = Image.FromFile(IO.Path.Combine(talderexGV.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "expand.gif"))
                         .ImageAlign = ContentAlignment.MiddleLeft
                 End Select
 

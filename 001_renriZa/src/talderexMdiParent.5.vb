@@ -206,7 +206,7 @@ Partial Public Class talderexMdiParent
             Dim pnlControl As Panel = pForm.Controls.Find(pnlName, True)(0)
             If senderButton.Text = "Expand All" Then
                 senderButton.Text = "Collapse All"
-                senderButton.Image = System.Drawing.Image.FromFile(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\collapse.gif")
+                senderButton.Image = System.Drawing.Image.FromFile(IO.Path.Combine(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "collapse.gif"))
 
                 For Each item As Control In pnlControl.Controls
                     If TypeOf (item) Is Panel Then
@@ -221,13 +221,13 @@ Partial Public Class talderexMdiParent
                     Else
                         ' Every non-panel child is cast to Button. Any other control type throws
                         ' and stops the loop part way.
-                        CType(item, Button).Image = System.Drawing.Image.FromFile(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\collapse.gif")
+                        CType(item, Button).Image = System.Drawing.Image.FromFile(IO.Path.Combine(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "collapse.gif"))
                     End If
                 Next
 
             Else
                 senderButton.Text = "Expand All"
-                senderButton.Image = System.Drawing.Image.FromFile(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\expand.gif")
+                senderButton.Image = System.Drawing.Image.FromFile(IO.Path.Combine(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "expand.gif"))
                 For Each item As Control In pnlControl.Controls
                     If TypeOf (item) Is Panel Then
                         Dim itemPnl As Panel = item
@@ -237,7 +237,7 @@ Partial Public Class talderexMdiParent
                                 itemPnl.Height = 35
                         End Select
                     Else
-                        CType(item, Button).Image = System.Drawing.Image.FromFile(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\expand.gif")
+                        CType(item, Button).Image = System.Drawing.Image.FromFile(IO.Path.Combine(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "expand.gif"))
                     End If
                 Next
             End If
@@ -261,10 +261,10 @@ Partial Public Class talderexMdiParent
                     ' panel.
                     If pnlControl.Height = 35 Then
                         pnlControl.Height = (pnlControl.Controls.Count * 20) + 20
-                        CType(sender, Button).Image = System.Drawing.Image.FromFile(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\collapse.gif")
+                        CType(sender, Button).Image = System.Drawing.Image.FromFile(IO.Path.Combine(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "collapse.gif"))
                     Else
                         pnlControl.Height = 35
-                        CType(sender, Button).Image = System.Drawing.Image.FromFile(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "") & "\expand.gif")
+                        CType(sender, Button).Image = System.Drawing.Image.FromFile(IO.Path.Combine(Me.talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", ""), "expand.gif"))
                     End If
             End Select
             Exit Sub

@@ -23,11 +23,12 @@ Partial Public Class talderexMdiParent
         bw = New BackgroundWorker
         cmMenuLink = New ContextMenuStrip
         cmMenuLink.Items.Add("Add to favourite", Nothing, AddressOf cmMenuLink_Click)
-        lstMasterCodeList1 = New lstMasterCodeList With {.Name = "lstMasterCodeList1", .Visible = False}
-        optionlist1 = New optionlist With {.Name = "optionlist1", .Visible = False}
+        lstMasterCodeList1 = New lstMasterCodeList With {.Name = "lstMasterCodeList1", .Visible = False, .TabIndex = 900}
+        optionlist1 = New optionlist With {.Name = "optionlist1", .Visible = False, .TabIndex = 901}
         Controls.Add(lstMasterCodeList1)
         Controls.Add(optionlist1)
         AddHandler Me.Shown, AddressOf talderexMdiParent_Shown
+        ActiveControl = txtSearch
     End Sub
 
     ''' <summary>

@@ -87,4 +87,49 @@ Public Module TestSupport
                    Return True
                End Function
     End Function
+
+    ''' <summary>
+    ''' A handler for the Login dialog that tries each "user/password" pair in turn, then cancels.
+    ''' </summary>
+    Public Function loginAs(ParamArray attempts() As String) As Func(Of Form, Boolean)
+        Dim tried As Integer = 0
+        Return Function(dialog)
+                   If Not TypeOf dialog Is talderexMessage OrElse Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType.Name = "MessageBoxForm") Then Return False
+                   If tried = attempts.Length Then
+                       Dim cancel = CType(dialog.Controls.Find("btnCancel", True)(0), Button)
+                       cancel.Focus()
+                       dialog.BeginInvoke(New Action(AddressOf cancel.PerformClick))
+                       Return True
+                   End If
+                   Dim userBox = dialog.Controls.Find("loginTxt_1", True)(0), passwordBox = dialog.Controls.Find("loginTxt_2", True)(0)
+                   Dim yes = CType(dialog.Controls.Find("btnYes", True)(0), Button)
+                   userBox.Text = attempts(tried).Split("/"c)(0)
+                   passwordBox.Text = attempts(tried).Split("/"c)(1)
+                   tried += 1
+                   userBox.Focus() : passwordBox.Focus() : yes.Focus()
+                   ' Posted, so the timer's tick has returned before a message box can open.
+                   dialog.BeginInvoke(New Action(AddressOf yes.PerformClick))
+                   Return False
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' Clicks a menu entry of the main window as a user does, by its form code.
+    ''' </summary>
+    Public Sub clickMenu(ByVal window As talderexMdiParent, ByVal formCode As String)
+        Dim entry = CType(field(window, "menulist"), List(Of talderexRAFiles)).First(Function(x) x.fldValue.Split(","c).Length > 2 AndAlso x.fldValue.Split(","c)(2) = formCode)
+        window.ClickHandler(New Label With {.Tag = entry}, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' The main window past the licence check, with the seed's admin logged in through menu 0036.
+    ''' </summary>
+    Public Function loggedInWindow() As talderexMdiParent
+        freshSettings()
+        Dim window = startMainWindow()
+        answering(Sub() window.ClickHandler(New Label With {.Tag = New talderexRAFiles With {.fldId = "Login", .fldValue = "0,Enable,0036,"}}, EventArgs.Empty), loginAs("admin/admin123"))
+        window.setClientDtails()
+        pump()
+        Return window
+    End Function
 End Module
