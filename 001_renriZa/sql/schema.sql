@@ -47,11 +47,11 @@ CREATE TABLE talderex_0010_terminal (
 CREATE TABLE talderex_0010_company (
   mautono INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   listsno INT NOT NULL DEFAULT 0,
-  fldgroup VARCHAR(20) NOT NULL DEFAULT '',
-  fldid VARCHAR(50) NOT NULL DEFAULT '',
-  fldtype VARCHAR(20) NOT NULL DEFAULT '',
-  flddescription VARCHAR(100) NOT NULL DEFAULT '',
-  fldvalue VARCHAR(255) NOT NULL DEFAULT ''
+  fldGroup VARCHAR(20) NOT NULL DEFAULT '',
+  fldId VARCHAR(50) NOT NULL DEFAULT '',
+  fldType VARCHAR(20) NOT NULL DEFAULT '',
+  fldDescription VARCHAR(100) NOT NULL DEFAULT '',
+  fldValue VARCHAR(255) NOT NULL DEFAULT ''
 ) ENGINE=InnoDB;
 
 -- 0011 financial years: fldid year id, fldtype company id, fldvalue the year's name
@@ -59,11 +59,11 @@ CREATE TABLE talderex_0010_company (
 CREATE TABLE talderex_0011_financialyear (
   mautono INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   listsno INT NOT NULL DEFAULT 0,
-  fldgroup VARCHAR(20) NOT NULL DEFAULT '',
-  fldid VARCHAR(50) NOT NULL DEFAULT '',
-  fldtype VARCHAR(20) NOT NULL DEFAULT '',
-  flddescription VARCHAR(100) NOT NULL DEFAULT '',
-  fldvalue VARCHAR(255) NOT NULL DEFAULT ''
+  fldGroup VARCHAR(20) NOT NULL DEFAULT '',
+  fldId VARCHAR(50) NOT NULL DEFAULT '',
+  fldType VARCHAR(20) NOT NULL DEFAULT '',
+  fldDescription VARCHAR(100) NOT NULL DEFAULT '',
+  fldValue VARCHAR(255) NOT NULL DEFAULT ''
 ) ENGINE=InnoDB;
 
 -- 0019 auto numbers: fldid transaction type, fldtype counter no, fldvalue the last number

@@ -118,13 +118,13 @@ Partial Public Class optionlist
                     SQLstring = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", groupString.Split("-")(0), "", "TableTerminal", "", "")
 
                     LinesEffected = talderexDbsTool.talderexExecuteSQL("UPDATE " & SQLstring & " SET " &
-                                                              "flddescription = '" & SqlValue(dgvCurrent.Rows(0).Cells("flddescription").Value) & "', " &
-                                                              "fldvalue = '" & SqlValue(dgvCurrent.Rows(0).Cells("fldvalue").Value) & "' " &
+                                                              "flddescription = '" & SqlValue(dgvCurrent.Rows(0).Cells("fldDescription").Value) & "', " &
+                                                              "fldvalue = '" & SqlValue(dgvCurrent.Rows(0).Cells("fldValue").Value) & "' " &
                                                               "WHERE fldgroup = '" & SqlValue(galreniaDictionary("counterNo")) & "'", 0, False)
                     ' These dictionary values mirror what was just written, so the rest of the
                     ' application sees the new company without reloading.
-                    galreniaDictionary("companyId") = dgvCurrent.Rows(0).Cells("flddescription").Value
-                    galreniaDictionary("versionName") = dgvCurrent.Rows(0).Cells("fldtype").Value
+                    galreniaDictionary("companyId") = dgvCurrent.Rows(0).Cells("fldDescription").Value
+                    galreniaDictionary("versionName") = dgvCurrent.Rows(0).Cells("fldType").Value
                     'Updates the currently selected company name
                     SQLstring = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "0034", "", "TableDefaults", "", "")
                     ' The database name is taken from the table name's text before the first "_".
@@ -165,9 +165,9 @@ Partial Public Class optionlist
             ' type, which saveData later stores as companyId and versionName.
             If groupStringSplit = "0010" Then
                 dgvCurrent(dgvCurrent.Columns("fldDescription").Index, dgvCurrent.SelectedRows(0).Index).Value =
-                        dgvOptions(dgvOptions.Columns("fldid").Index, dgvOptions.SelectedRows(0).Index).Value
+                        dgvOptions(dgvOptions.Columns("fldId").Index, dgvOptions.SelectedRows(0).Index).Value
                 dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value =
-                        dgvOptions(dgvOptions.Columns("fldgroup").Index, dgvOptions.SelectedRows(0).Index).Value
+                        dgvOptions(dgvOptions.Columns("fldGroup").Index, dgvOptions.SelectedRows(0).Index).Value
             End If
             dgvCurrent(dgvCurrent.Columns("fldValue").Index, dgvCurrent.SelectedRows(0).Index).Value =
                    dgvOptions(dgvOptions.Columns("fldValue").Index, dgvOptions.SelectedRows(0).Index).Value

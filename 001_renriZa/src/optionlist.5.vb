@@ -82,10 +82,12 @@ Partial Public Class optionlist
         Try
             ' Cleared after one use, so only the first selection change after Enter is undone and
             ' later moves work normally.
-            If CurrentcelWasEndEdit IsNot Nothing Then
-                dgvCurrent.CurrentCell = CurrentcelWasEndEdit
-            End If
+            ' Cleared before the cell is set back, since that raises this event again.
+            Dim restoreCell As DataGridViewCell = CurrentcelWasEndEdit
             CurrentcelWasEndEdit = Nothing
+            If restoreCell IsNot Nothing Then
+                dgvCurrent.CurrentCell = restoreCell
+            End If
 
             If dgvCurrent.SelectedRows.Count > 0 Then
                 ' The option list is rebuilt for the newly selected row's type.
@@ -161,10 +163,12 @@ Partial Public Class optionlist
 
     Private Sub dgvOptions_SelectionChanged(sender As Object, e As System.EventArgs) Handles dgvOptions.SelectionChanged
         Try
-            If OptionscelWasEndEdit IsNot Nothing Then
-                dgvOptions.CurrentCell = OptionscelWasEndEdit
-            End If
+            ' Cleared before the cell is set back, since that raises this event again.
+            Dim restoreCell As DataGridViewCell = OptionscelWasEndEdit
             OptionscelWasEndEdit = Nothing
+            If restoreCell IsNot Nothing Then
+                dgvOptions.CurrentCell = restoreCell
+            End If
         Catch ex As Exception : renriZaVariables.talderexErrorHandler(ex)
         Finally
         End Try
@@ -181,7 +185,7 @@ Partial Public Class optionlist
             '--------------------
             If groupString.Split("-")(0) = "0011" Then
                 ' Group "0011" takes the financial year from the first row's value.
-                renriZaVariables.galreniaDictionary("financialYear") = dgvCurrent.Rows(0).Cells("fldvalue").Value
+                renriZaVariables.galreniaDictionary("financialYear") = dgvCurrent.Rows(0).Cells("fldValue").Value
                 Select Case renriZaVariables.galreniaDictionary("financialYear").ToLower
                     Case "Current Year".ToLower : renriZaVariables.galreniaDictionary("databaseYear") = "talderex_curr"
                     ' The database name is the first three letters in lower case, "_", then the

@@ -10,25 +10,6 @@ Imports MySql.Data.MySqlClient
 Public Class PostingTests
     Private ReadOnly gv As New renriZaVariables
 
-    Private Sub loadSchema()
-        Dim info As New ProcessStartInfo("mariadb") With {.UseShellExecute = False, .RedirectStandardInput = True}
-        Using p As Process = Process.Start(info)
-            p.StandardInput.Write(File.ReadAllText(Path.Combine(binPath, "sql", "schema.sql")))
-            p.StandardInput.Close()
-            p.WaitForExit()
-            Assert.Equal(0, p.ExitCode)
-        End Using
-    End Sub
-
-    Private Function sql(ByVal text As String) As String
-        Using conn As MySqlConnection = gv.talderexDbsConnection(False)
-            conn.Open()
-            Using cmd As New MySqlCommand(text, conn)
-                Return Convert.ToString(cmd.ExecuteScalar)
-            End Using
-        End Using
-    End Function
-
     ' The balances the lookups show, the journals' pending rows and the transactions' marks.
     Private Function balances() As String
         Return sql("SELECT CONCAT_WS(' | ', (SELECT GROUP_CONCAT(fldstorid, '/', fldprodid, '=', fldclbal ORDER BY 1) FROM talderex_curr.prd_08_stores_balance)" &

@@ -21,7 +21,11 @@ Public Module TestSupport
     End Function
 
     Public Function field(ByVal target As Object, ByVal name As String) As Object
-        Return target.GetType.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(target)
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim found = target.GetType.GetField(name, flags)
+        ' A WithEvents field is reached through the property the compiler makes for it.
+        If found Is Nothing Then Return target.GetType.GetProperty(name, flags).GetValue(target)
+        Return found.GetValue(target)
     End Function
 
     Public Function invoke(ByVal target As Object, ByVal name As String, ParamArray args() As Object) As Object
@@ -131,5 +135,31 @@ Public Module TestSupport
         window.setClientDtails()
         pump()
         Return window
+    End Function
+
+    ''' <summary>
+    ''' Loads the shipped schema and seed again, for tests that change data.
+    ''' </summary>
+    Public Sub loadSchema()
+        Dim info As New Diagnostics.ProcessStartInfo("mariadb") With {.UseShellExecute = False, .RedirectStandardInput = True}
+        Using p As Diagnostics.Process = Diagnostics.Process.Start(info)
+            p.StandardInput.Write(File.ReadAllText(Path.Combine(binPath, "sql", "schema.sql")))
+            p.StandardInput.Close()
+            p.WaitForExit()
+            Assert.Equal(0, p.ExitCode)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The first value a query gives, with @v set to the value.
+    ''' </summary>
+    Public Function sql(ByVal text As String, Optional ByVal value As String = "") As String
+        Using conn As MySql.Data.MySqlClient.MySqlConnection = New renriZaVariables().talderexDbsConnection(False)
+            conn.Open()
+            Using cmd As New MySql.Data.MySqlClient.MySqlCommand(text, conn)
+                cmd.Parameters.AddWithValue("@v", value)
+                Return Convert.ToString(cmd.ExecuteScalar)
+            End Using
+        End Using
     End Function
 End Module

@@ -8,16 +8,6 @@ Imports MySql.Data.MySqlClient
 Public Class ToolsTests
     Private ReadOnly gv As New renriZaVariables
 
-    Private Function sql(ByVal text As String, Optional ByVal value As String = "") As String
-        Using conn As MySqlConnection = gv.talderexDbsConnection(False)
-            conn.Open()
-            Using cmd As New MySqlCommand(text, conn)
-                cmd.Parameters.AddWithValue("@v", value)
-                Return Convert.ToString(cmd.ExecuteScalar)
-            End Using
-        End Using
-    End Function
-
     Private Function tempFolder() As String
         Return Path.Combine(Path.GetTempPath(), "renriZa-" & Guid.NewGuid.ToString("N"))
     End Function

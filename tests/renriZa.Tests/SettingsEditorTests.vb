@@ -1,0 +1,116 @@
+Imports System.IO
+
+<Collection("window")>
+Public Class SettingsEditorTests
+    Private Function editor(ByVal window As talderexMdiParent) As optionlist
+        Return CType(field(window, "optionlist1"), optionlist)
+    End Function
+
+    Private Sub choose(ByVal list As optionlist, ByVal optionValue As String)
+        For Each row As DataGridViewRow In list.dgvOptions.Rows
+            If CStr(row.Cells("fldValue").Value) = optionValue Then row.Selected = True : list.dgvOptions.CurrentCell = row.Cells("fldValue")
+        Next
+        invoke(list, "dgvOptions_Click", list.dgvOptions, EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub financialYearSwitchesTheYearDatabase()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "0011")
+            Dim list = editor(window)
+            Assert.True(list.Visible)
+            Assert.Equal("Current Year", list.dgvCurrent.Rows(0).Cells("fldValue").Value)
+            invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+            Assert.True(list.dgvOptions.Rows.Count >= 2)
+            choose(list, "Previous 2025")
+            list.tsbExit.PerformClick()
+            Assert.Equal("pre_2025", renriZaVariables.galreniaDictionary("databaseYear"))
+            Assert.Contains("Previous 2025", window.Text)
+            Assert.False(list.Visible)
+        Finally
+            window.Close()
+        End Try
+    End Sub
+
+    Private Function selectRow(ByVal list As optionlist, ByVal description As String) As DataGridViewRow
+        Dim row = list.dgvCurrent.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("fldDescription").Value) = description)
+        list.dgvCurrent.CurrentCell = row.Cells("fldValue")
+        list.dgvCurrent.ClearSelection()
+        row.Selected = True
+        Return row
+    End Function
+
+    <Fact>
+    Public Sub companyChoiceIsSavedAndRenamesTheWindow()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "0010")
+            Dim list = editor(window)
+            invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+            Assert.True(list.dgvOptions.Rows.Count > 0)
+            choose(list, CStr(list.dgvOptions.Rows(0).Cells("fldValue").Value))
+            Assert.Equal("Yes", list.tscbRetain.Text)
+            list.tsbExit.PerformClick()
+            Dim chosen = CStr(list.dgvOptions.Rows(0).Cells("fldId").Value)
+            Assert.Equal(chosen, renriZaVariables.galreniaDictionary("companyId"))
+            Assert.Equal(chosen, sql("SELECT flddescription FROM talderex.talderex_0010_terminal WHERE fldgroup = '01'"))
+            Assert.Contains(renriZaVariables.galreniaDictionary("companyName"), window.Text)
+        Finally
+            window.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub booleanDefaultTogglesOnEnterAndIsSavedToTheTable()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "0034")
+            Dim list = editor(window)
+            Dim row = selectRow(list, "Accounts Bulk Post SP")
+            invoke(list, "dgvCurrent_KeyDown", list.dgvCurrent, New KeyEventArgs(Keys.Enter))
+            Assert.Equal("ENABLE", row.Cells("fldValue").Value)
+            list.tsbSet.PerformClick()
+            Assert.Equal("ENABLE", sql("SELECT fldvalue FROM talderex_curr.def_0034_defaults WHERE flddescription = 'Accounts Bulk Post SP'"))
+            Assert.Equal("ENABLE", renriZaVariables.defaultTbl.Select("flddescription = 'Accounts Bulk Post SP'")(0)("fldvalue"))
+        Finally
+            window.Close()
+            loadSchema()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub terminalTextIsSavedToTheSettingsFileAndReloaded()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "9602")
+            Dim list = editor(window)
+            selectRow(list, list.dgvCurrent.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("fldId").Value) = "BackupPath").Cells("fldDescription").Value)
+            invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+            Assert.True(list.pnlText.Visible)
+            list.mText.Text = "/tmp/elsewhere"
+            invoke(list, "mText_KeyDown", list.mText, New KeyEventArgs(Keys.Enter))
+            list.tsbSet.PerformClick()
+            Assert.Equal("/tmp/elsewhere", New renriZaVariables().talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "BackupPath"))
+            Assert.Contains("/tmp/elsewhere", IO.File.ReadAllText(IO.Path.Combine(renriZaVariables.settingsPath, "initialize.txt")))
+        Finally
+            window.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub periodMonthsFollowTheFiveLeadingChoices()
+        Dim window = loggedInWindow()
+        Try
+            Dim list = editor(window)
+            list.dgvCurrent.DataSource = New List(Of talderexRAFiles) From {New talderexRAFiles With {.fldGroup = "0013", .fldId = "Period", .fldType = "Period", .fldDescription = "Period", .fldValue = ""}}
+            list.dgvCurrent.Rows(0).Selected = True
+            list.fromDate.CustomFormat = "dd/MM/yyyy"
+            list.cmbPeriod.SelectedItem = "January"
+            Dim year = If(Today.Month < 1, Today.Year - 1, Today.Year)
+            Assert.Equal("01/01/" & year & " TO 31/01/" & year, list.dgvCurrent.Rows(0).Cells("fldValue").Value)
+        Finally
+            window.Close()
+        End Try
+    End Sub
+End Class
