@@ -153,6 +153,10 @@ Public Class talderexMessage
                             End If
                     End Select
                 Case "FootNote".ToLower
+                    ' The notes are read here, as noteTxt_LostFocus skips this mode.
+                    For i As Integer = 1 To 3
+                        m_talderexMsgString(i) = Me.pnlComponents.Controls("noteTxt_" & i).Text
+                    Next
                 Case "Login".ToLower
                     Select Case Me.ActiveControl.Name.ToLower
                         Case "btnYes".ToLower

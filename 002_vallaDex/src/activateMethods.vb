@@ -555,7 +555,7 @@ Public Class activateMethods
             Dim idx As Integer = 0
             Dim gotOne As Boolean = False
             clientListLicence = fileTOlist(filePath)
-            If clientListLicence.Count > 1 Then
+            If clientListLicence IsNot Nothing AndAlso clientListLicence.Count > 1 Then
                 For i = 0 To clientListLicence.Count - 1
                     If clientListLicence(i).systemType = "CLIENT" Then
                         If verifyExistingActivate(clientListLicence(i), recItemList(1)) Then

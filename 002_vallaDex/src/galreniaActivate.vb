@@ -709,7 +709,7 @@ Public Class galreniaActivate
 
     Private Sub lnklblClose_Click(sender As Object, e As EventArgs) Handles lnklblClose.Click
         Try
-            Me.Close()
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close)) 'after the link's mouse-up, which Mono runs on the closed form
         Catch ex As Exception
             talderexErrorHandler(ex)
         Finally

@@ -116,8 +116,8 @@ Public Class galreniaToolsMethods
     End Function
 
     ''' <summary>
-    ''' The defaults table back to the shipped rows: those sql/schema.sql inserts into this year's
-    ''' database, or sql/defaults.sql for a database the schema does not hold; then read again.
+    ''' The defaults table back to the shipped rows, those sql/schema.sql inserts into this year's
+    ''' database; then read again.
     ''' </summary>
     Public Function talderexDefaultSet() As Boolean
         Try
@@ -126,7 +126,7 @@ Public Class galreniaToolsMethods
             Dim schema As String = File.ReadAllText(Path.Combine(programFolder, "sql", "schema.sql"))
             Dim block As String = Regex.Match(schema, "^USE `" & Regex.Escape(db) & "`;(.*?)(?=^USE `|\z)", RegexOptions.Singleline Or RegexOptions.Multiline).Groups(1).Value
             Dim rows = Regex.Matches(block, "^INSERT INTO `?" & Regex.Escape(table) & "\b.*?;[ \t]*$", RegexOptions.Singleline Or RegexOptions.Multiline).Cast(Of Match).Select(Function(m) m.Value).ToList
-            Dim sql As String = If(rows.Count > 0, "DELETE FROM `" & table & "`;" & vbLf & String.Join(vbLf, rows), File.ReadAllText(Path.Combine(programFolder, "sql", "defaults.sql")))
+            Dim sql As String = "DELETE FROM `" & table & "`;" & vbLf & String.Join(vbLf, rows)
             runSql(db, "START TRANSACTION;" & vbLf & sql & vbLf & "COMMIT;")
             Using conn = gv.talderexDbsConnection(False), adapter As New MySqlDataAdapter("SELECT * FROM `" & db & "`.`" & table & "` ORDER BY mautono", conn)
                 Dim fresh As New DataTable
