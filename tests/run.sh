@@ -3,7 +3,7 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build renriZa.slnx -nologo -v q -clp:ErrorsOnly || exit 1
-export MONO_IOMAP=all
+export MONO_IOMAP=all LANG=en_GB.UTF-8
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 rm -f bin/test-results.xml
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" bin/renriZa.Tests.dll -noshadow -parallel none -xml bin/test-results.xml "$@"

@@ -664,6 +664,8 @@ Public Class lstMasterCodeList
                             Dim stockTable As DataTable = Nothing
                             stockTable = talderexDbsTool.talderexReaderDataTable("fldstorid as store, fldclbal as qty", "prd_08_stores_balance", "fldprodid = '" & codKey & "'", "fldstorid", "", "", 0, False, False)
                             Dim totalStock, totalPending, totalBalance As Decimal
+                            ' Mono binds the rows again when the grid's window is made, dropping values set before.
+                            If Not stockGrid.IsHandleCreated Then stockGrid.Handle.ToInt64()
 
                             For Each gridRow As DataGridViewRow In stockGrid.Rows
                                 gridRow.Cells("stockUnit").Value = unitStr

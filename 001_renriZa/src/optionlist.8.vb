@@ -47,7 +47,7 @@ Partial Public Class optionlist
                             ' before escaping, so the query still runs.
                             dfTable = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(renriZaVariables.dlistInfoplus, "=", "Value", groupString.Split("-")(0), "", "TableTerminal", "", "")
 
-                            dbtbl = talderexDbsTool.GetListTable("SELECT listsno, fldGroup, fldId, fldType, fldDescription, fldValue FROM " & dfTable & " WHERE fldid = '" & MySqlHelper.EscapeString(If(renriZaVariables.galreniaDictionary("productId"), "")) & "' AND fldgroup = '" & MySqlHelper.EscapeString(If(renriZaVariables.galreniaDictionary("counterNo"), "")) & "'", 1, False)
+                            dbtbl = talderexDbsTool.GetListTable("SELECT fldGroup, fldId, fldType, fldDescription, fldValue FROM " & dfTable & " WHERE fldid = '" & MySqlHelper.EscapeString(If(renriZaVariables.galreniaDictionary("productId"), "")) & "' AND fldgroup = '" & MySqlHelper.EscapeString(If(renriZaVariables.galreniaDictionary("counterNo"), "")) & "'", 1, False)
 
                         Case "0012", "0013", "0014", "0015", "0016", "0034", "0040", "0041", "3600", "6800", "7000", "7100", "J600"
 
@@ -56,7 +56,7 @@ Partial Public Class optionlist
                             ' "_". For example, "abc_defaults" is read from the database named for
                             ' "abc".
                             dfTable = talderexGV.talderexDatabaseName(terminal.Split("_")(0), False, "") & "." & terminal
-                            dbtbl = talderexDbsTool.GetListTable("SELECT listsno, fldGroup, fldId, fldType, fldDescription, fldValue FROM " & dfTable & " WHERE fldgroup = '" & MySqlHelper.EscapeString(groupString.Split("-")(0)) & "' ORDER BY mautono", 1, False)
+                            dbtbl = talderexDbsTool.GetListTable("SELECT fldGroup, fldId, fldType, fldDescription, fldValue FROM " & dfTable & " WHERE fldgroup = '" & MySqlHelper.EscapeString(groupString.Split("-")(0)) & "' ORDER BY mautono", 1, False)
 
                             ' For these versions, only the first row described as 'Inventory' is
                             ' removed from the result.

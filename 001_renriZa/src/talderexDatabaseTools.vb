@@ -1059,7 +1059,7 @@ Public Class talderexDatabaseTools
         Get
             Dim errorExists As Boolean = False
             Dim errorText As String = ""
-            For Each ctrl As Control In meform.Controls
+            For Each ctrl As Control In meform.Controls.Cast(Of Control).ToArray ' Mono's ErrorProvider adds a control to the form on each call
                 ''!-For each control in the form 
                 If errClear Then
                     erProvider.SetError(ctrl, "")

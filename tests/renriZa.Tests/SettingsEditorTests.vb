@@ -47,7 +47,6 @@ Public Class SettingsEditorTests
         Try
             clickMenu(window, "0010")
             Dim list = editor(window)
-            invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
             Assert.True(list.dgvOptions.Rows.Count > 0)
             choose(list, CStr(list.dgvOptions.Rows(0).Cells("fldValue").Value))
             Assert.Equal("Yes", list.tscbRetain.Text)
@@ -103,6 +102,8 @@ Public Class SettingsEditorTests
         Dim window = loggedInWindow()
         Try
             Dim list = editor(window)
+            list.talderexGroupString = "0013"
+            list.Visible = True
             list.dgvCurrent.DataSource = New List(Of talderexRAFiles) From {New talderexRAFiles With {.fldGroup = "0013", .fldId = "Period", .fldType = "Period", .fldDescription = "Period", .fldValue = ""}}
             list.dgvCurrent.Rows(0).Selected = True
             list.fromDate.CustomFormat = "dd/MM/yyyy"
