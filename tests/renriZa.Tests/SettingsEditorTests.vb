@@ -114,4 +114,43 @@ Public Class SettingsEditorTests
             window.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub masterCodeEditorNamesTheCodeAndListsAnUnknownOne()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "0015")
+            Dim list = editor(window)
+            Dim row = selectRow(list, "Default Customer")
+            invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+            Assert.True(list.pnlMasterCode.Visible)
+            Assert.Equal("0101-000001", list.mcode.Text)
+            Assert.Equal(sql("SELECT flddebtorname FROM talderex_curr.mst_01_customer WHERE flddebtorid = '0101-000001'"), list.mName.Text)
+            list.mcode.Text = "0101-000002"
+            invoke(list, "mcode_Validating", list.mcode, New System.ComponentModel.CancelEventArgs)
+            invoke(list, "mcode_LostFocus", list.mcode, EventArgs.Empty)
+            Assert.Equal(sql("SELECT flddebtorname FROM talderex_curr.mst_01_customer WHERE flddebtorid = '0101-000002'"), list.mName.Text)
+            Assert.Equal("0101-000002", row.Cells("fldValue").Value)
+            list.mcode.Text = "zz"
+            invoke(list, "mcode_Validating", list.mcode, New System.ComponentModel.CancelEventArgs)
+            Assert.True(String.IsNullOrEmpty(list.mName.Text))
+            Assert.True(window.lstMasterCodeList1.Visible)
+        Finally
+            window.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub defaultReloadsTheStoredValuesOverUnsavedEdits()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "0017")
+            Dim list = editor(window)
+            selectRow(list, "Listing Title").Cells("fldValue").Value = "unsaved"
+            list.tsbdefault.PerformClick()
+            Assert.Equal("InfoPlus Listing", selectRow(list, "Listing Title").Cells("fldValue").Value)
+        Finally
+            window.Close()
+        End Try
+    End Sub
 End Class
