@@ -153,4 +153,25 @@ Public Class SettingsEditorTests
             window.Close()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub editorDragsByItsBodyAndF7StepsTheCodeType()
+        Dim window = loggedInWindow()
+        Try
+            clickMenu(window, "0017")
+            Dim list = editor(window)
+            Dim start = list.Location
+            invoke(list, "optionlist_MouseDown", list, New MouseEventArgs(MouseButtons.Left, 1, 10, 5, 0))
+            invoke(list, "optionlist_MouseMove", list, New MouseEventArgs(MouseButtons.Left, 0, 14, 8, 0))
+            invoke(list, "optionlist_MouseUp", list, New MouseEventArgs(MouseButtons.Left, 1, 14, 8, 0))
+            invoke(list, "optionlist_MouseMove", list, New MouseEventArgs(MouseButtons.None, 0, 50, 50, 0))
+            Assert.Equal(New Point(start.X + 4, start.Y + 3), list.Location)
+            Dim types = list.cmbCodeType.Items.Count
+            list.cmbCodeType.SelectedIndex = types - 1
+            invoke(list, "cmbCodeType_KeyDown", list.cmbCodeType, New KeyEventArgs(Keys.F7))
+            Assert.Equal(0, list.cmbCodeType.SelectedIndex)
+        Finally
+            window.Close()
+        End Try
+    End Sub
 End Class
