@@ -231,6 +231,8 @@ CREATE TABLE prd_05_product_barcode (
 ) ENGINE=InnoDB;
 -- stock movements not yet posted: cod product id, store, unit, quantities in and out
 CREATE TABLE prd_05_pendingjournal (
+  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  mtno VARCHAR(20) NOT NULL DEFAULT '',
   cod VARCHAR(20) NOT NULL,
   store VARCHAR(20) NOT NULL,
   unit VARCHAR(10) NOT NULL,
@@ -468,8 +470,6 @@ INSERT INTO trn_42_journal (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
 -- SR serial, J0 service, the others general); posted rows are removed and a transaction with no
 -- rows left is marked Posted in its trn table. Account movements not yet posted: ledger the master
 -- code (01 customer, 02 supplier, 03 employee, 04 account), cod its id, dr and cr amounts.
-ALTER TABLE prd_05_pendingjournal ADD COLUMN mtno VARCHAR(20) NOT NULL DEFAULT '',
-  ADD COLUMN id INT NOT NULL AUTO_INCREMENT PRIMARY KEY;
 CREATE TABLE mst_00_pendingjournal (
   id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   mtno VARCHAR(20) NOT NULL DEFAULT '',
@@ -497,195 +497,39 @@ USE `pre_2025`;
 
 -- defaults of the option editor (groups 0012..J600): fldid key, fldtype editor
 -- (Text, Options, Boolean, Period, Date or a master code type), flddescription label
-CREATE TABLE def_0034_defaults (
-  mautono INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
-  listsno INT NOT NULL DEFAULT 0,
-  fldgroup VARCHAR(20) NOT NULL DEFAULT '',
-  fldid VARCHAR(50) NOT NULL DEFAULT '',
-  fldtype VARCHAR(20) NOT NULL DEFAULT '',
-  flddescription VARCHAR(100) NOT NULL DEFAULT '',
-  fldvalue VARCHAR(255) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
+CREATE TABLE def_0034_defaults LIKE talderex_curr.def_0034_defaults;
 
-CREATE TABLE mst_01_customer (
-  flddebtorid VARCHAR(20) NOT NULL PRIMARY KEY,
-  flddebtorname VARCHAR(100) NOT NULL DEFAULT '',
-  flddebtortel VARCHAR(30) NOT NULL DEFAULT '',
-  flddebtormobile VARCHAR(30) NOT NULL DEFAULT '',
-  flddebtorremark VARCHAR(100) NOT NULL DEFAULT '',
-  flddebtorledgertype VARCHAR(20) NOT NULL DEFAULT '',
-  flddebtorgroup VARCHAR(20) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE mst_01_customer_feature (
-  fldftrdebtorid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldftrsalesmanid VARCHAR(20) NOT NULL DEFAULT '',
-  fldftrcreditlimit DECIMAL(18,2) NOT NULL DEFAULT 0,
-  fldvatregno VARCHAR(30) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE mst_02_supplier (
-  fldcreditorid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldcreditorname VARCHAR(100) NOT NULL DEFAULT '',
-  fldcreditortel VARCHAR(30) NOT NULL DEFAULT '',
-  fldcreditormobile VARCHAR(30) NOT NULL DEFAULT '',
-  fldcreditorremark VARCHAR(100) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE mst_03_employees (
-  fldemployeeid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldemployeename VARCHAR(100) NOT NULL DEFAULT '',
-  fldemployeetel VARCHAR(30) NOT NULL DEFAULT '',
-  fldemployeemobile VARCHAR(30) NOT NULL DEFAULT '',
-  fldemployeeremark VARCHAR(100) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE mst_04_accounts (
-  fldaccountid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldaccountname VARCHAR(100) NOT NULL DEFAULT '',
-  fldaccounttype VARCHAR(20) NOT NULL DEFAULT '',
-  fldaccountremark VARCHAR(100) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE mst_06_group (
-  fldaccgroupid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldaccgroupname VARCHAR(100) NOT NULL DEFAULT '',
-  fldaccgroupnature VARCHAR(20) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE mst_01_customer_balance (
-  fldid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE mst_02_supplier_balance (
-  fldid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE mst_03_employees_balance (
-  fldid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE mst_04_accounts_balance (
-  fldid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE mst_06_group_balance (
-  fldid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE prd_05_product_balance (
-  fldid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE prd_05_product (
-  fldproductid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldproductname VARCHAR(100) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE prd_05_product_unit (
-  fldunitcode VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldunitproductid VARCHAR(20) NOT NULL,
-  fldunitproductunit VARCHAR(10) NOT NULL,
-  fldunitrelation DECIMAL(18,4) NOT NULL DEFAULT 1,
-  fldunitcost DECIMAL(18,2) NOT NULL DEFAULT 0,
-  fldunitprice DECIMAL(18,2) NOT NULL DEFAULT 0,
-  fldunitdefault CHAR(1) NOT NULL DEFAULT 'N',
-  fldunitdsno INT NOT NULL DEFAULT 1,
-  KEY unit_product (fldunitproductid)
-) ENGINE=InnoDB;
-CREATE TABLE prd_05_product_feature (
-  fldftrproductid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldftrpacking VARCHAR(30) NOT NULL DEFAULT '',
-  fldftrinputvat DECIMAL(5,2) NOT NULL DEFAULT 0,
-  fldftroutputvat DECIMAL(5,2) NOT NULL DEFAULT 0
-) ENGINE=InnoDB;
-CREATE TABLE prd_05_product_partno (
-  fldpartnoid VARCHAR(30) NOT NULL PRIMARY KEY,
-  fldpartnoproductid VARCHAR(20) NOT NULL
-) ENGINE=InnoDB;
-CREATE TABLE prd_05_product_barcode (
-  fldbarcode VARCHAR(30) NOT NULL PRIMARY KEY,
-  fldbcodeproductid VARCHAR(20) NOT NULL,
-  fldbcodeunit VARCHAR(10) NOT NULL
-) ENGINE=InnoDB;
+CREATE TABLE mst_01_customer LIKE talderex_curr.mst_01_customer;
+CREATE TABLE mst_01_customer_feature LIKE talderex_curr.mst_01_customer_feature;
+CREATE TABLE mst_02_supplier LIKE talderex_curr.mst_02_supplier;
+CREATE TABLE mst_03_employees LIKE talderex_curr.mst_03_employees;
+CREATE TABLE mst_04_accounts LIKE talderex_curr.mst_04_accounts;
+CREATE TABLE mst_06_group LIKE talderex_curr.mst_06_group;
+CREATE TABLE mst_01_customer_balance LIKE talderex_curr.mst_01_customer_balance;
+CREATE TABLE mst_02_supplier_balance LIKE talderex_curr.mst_02_supplier_balance;
+CREATE TABLE mst_03_employees_balance LIKE talderex_curr.mst_03_employees_balance;
+CREATE TABLE mst_04_accounts_balance LIKE talderex_curr.mst_04_accounts_balance;
+CREATE TABLE mst_06_group_balance LIKE talderex_curr.mst_06_group_balance;
+CREATE TABLE prd_05_product_balance LIKE talderex_curr.prd_05_product_balance;
+CREATE TABLE prd_05_product LIKE talderex_curr.prd_05_product;
+CREATE TABLE prd_05_product_unit LIKE talderex_curr.prd_05_product_unit;
+CREATE TABLE prd_05_product_feature LIKE talderex_curr.prd_05_product_feature;
+CREATE TABLE prd_05_product_partno LIKE talderex_curr.prd_05_product_partno;
+CREATE TABLE prd_05_product_barcode LIKE talderex_curr.prd_05_product_barcode;
 -- stock movements not yet posted: cod product id, store, unit, quantities in and out
-CREATE TABLE prd_05_pendingjournal (
-  cod VARCHAR(20) NOT NULL,
-  store VARCHAR(20) NOT NULL,
-  unit VARCHAR(10) NOT NULL,
-  qin DECIMAL(18,2) NOT NULL DEFAULT 0,
-  qout DECIMAL(18,2) NOT NULL DEFAULT 0,
-  KEY pending_product (cod)
-) ENGINE=InnoDB;
-CREATE TABLE prd_08_stores (
-  fldstoreid VARCHAR(20) NOT NULL PRIMARY KEY,
-  fldstorename VARCHAR(100) NOT NULL DEFAULT ''
-) ENGINE=InnoDB;
-CREATE TABLE prd_08_stores_balance (
-  fldstorid VARCHAR(20) NOT NULL,
-  fldprodid VARCHAR(20) NOT NULL,
-  fldclbal DECIMAL(18,2) NOT NULL DEFAULT 0,
-  PRIMARY KEY (fldstorid, fldprodid)
-) ENGINE=InnoDB;
+CREATE TABLE prd_05_pendingjournal LIKE talderex_curr.prd_05_pendingjournal;
+CREATE TABLE prd_08_stores LIKE talderex_curr.prd_08_stores;
+CREATE TABLE prd_08_stores_balance LIKE talderex_curr.prd_08_stores_balance;
 -- transactions (the types activateMethods.internalCheck counts for version TR): mtno the number
 -- ("2001-000001": type, counter, number), mdate, mcounter, mpost, mupdateflag
-CREATE TABLE trn_20_salesinvoice (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_20_salesinvoice_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_21_salesreturn (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_21_salesreturn_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_22_purchaseinvoice (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_22_purchaseinvoice_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_23_purchasereturn (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_23_purchasereturn_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_24_stocktransfer (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_24_stocktransfer_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_40_receipt (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_40_receipt_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_41_payment (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_41_payment_date (mdate)
-) ENGINE=InnoDB;
-CREATE TABLE trn_42_journal (
-  mtno VARCHAR(20) NOT NULL PRIMARY KEY,
-  mdate DATE NOT NULL,
-  mcounter VARCHAR(2) NOT NULL DEFAULT '01',
-  mpost VARCHAR(10) NOT NULL DEFAULT 'Open',
-  mupdateflag VARCHAR(20) NOT NULL DEFAULT '01',
-  KEY trn_42_journal_date (mdate)
-) ENGINE=InnoDB;
+CREATE TABLE trn_20_salesinvoice LIKE talderex_curr.trn_20_salesinvoice;
+CREATE TABLE trn_21_salesreturn LIKE talderex_curr.trn_21_salesreturn;
+CREATE TABLE trn_22_purchaseinvoice LIKE talderex_curr.trn_22_purchaseinvoice;
+CREATE TABLE trn_23_purchasereturn LIKE talderex_curr.trn_23_purchasereturn;
+CREATE TABLE trn_24_stocktransfer LIKE talderex_curr.trn_24_stocktransfer;
+CREATE TABLE trn_40_receipt LIKE talderex_curr.trn_40_receipt;
+CREATE TABLE trn_41_payment LIKE talderex_curr.trn_41_payment;
+CREATE TABLE trn_42_journal LIKE talderex_curr.trn_42_journal;
 
 INSERT INTO def_0034_defaults (listsno, fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES
   (1, '0012', 'CompanyName', 'Text', 'Company Name', 'Talderex Trading LLC'),
@@ -840,17 +684,7 @@ INSERT INTO trn_42_journal (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
 -- SR serial, J0 service, the others general); posted rows are removed and a transaction with no
 -- rows left is marked Posted in its trn table. Account movements not yet posted: ledger the master
 -- code (01 customer, 02 supplier, 03 employee, 04 account), cod its id, dr and cr amounts.
-ALTER TABLE prd_05_pendingjournal ADD COLUMN mtno VARCHAR(20) NOT NULL DEFAULT '',
-  ADD COLUMN id INT NOT NULL AUTO_INCREMENT PRIMARY KEY;
-CREATE TABLE mst_00_pendingjournal (
-  id INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
-  mtno VARCHAR(20) NOT NULL DEFAULT '',
-  ledger VARCHAR(2) NOT NULL,
-  cod VARCHAR(20) NOT NULL,
-  dr DECIMAL(18,2) NOT NULL DEFAULT 0,
-  cr DECIMAL(18,2) NOT NULL DEFAULT 0,
-  KEY pending_transaction (mtno)
-) ENGINE=InnoDB;
+CREATE TABLE mst_00_pendingjournal LIKE talderex_curr.mst_00_pendingjournal;
 INSERT INTO prd_05_pendingjournal (mtno, cod, store, unit, qin, qout) VALUES
   ('2001-000002', '0501-000002', '0801-000001', 'BTL', 0, 4),
   ('6801-000001', '0501-000003', '0801-000002', 'BAG', 0, 5),
