@@ -118,6 +118,29 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub rightDoubleClickOnALookupCodeOpensItsMasterScreenWithThatCode()
+        Dim window = loggedInWindow()
+        Try
+            Dim list = window.lstMasterCodeList1, box As New TextBox With {.Text = "s"}
+            window.Controls.Add(box)
+            Assert.Null(New talderexDatabaseTools().masterDetails(box, True, "01"))
+            For Each row In {0, 1}
+                Dim limit = Now.AddSeconds(15)
+                Do : pump(3) : Loop While list.codeListGrid.Rows.Count < 2 AndAlso Now < limit
+                invoke(list, "codeListGrid_CellMouseDoubleClick", list.codeListGrid, New DataGridViewCellMouseEventArgs(0, row, 0, 0, New MouseEventArgs(MouseButtons.Right, 2, 0, 0, 0)))
+                pump()
+                Assert.Equal(2, window.TabForms.TabPages.Count)
+                Dim master = CType(window.TabForms.SelectedTab.Tag, Form)
+                Assert.Equal("Customers", master.Text.Trim)
+                Dim record = CType(master.Controls.OfType(Of DataGridView).Single.DataSource, DataTable)
+                Assert.Equal(list.codeListGrid(0, row).Value, record.Rows(0)("flddebtorid"))
+            Next
+        Finally
+            window.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub connectionTestSaysConnected()
         Dim window = loggedInWindow()
         Try
