@@ -563,33 +563,12 @@ INSERT INTO def_0034_defaults (listsno, fldgroup, fldid, fldtype, flddescription
   (2, '7100', 'MeasureUnit', 'Text', 'Measure Unit', 'MTR'),
   (1, 'J600', 'ServiceAccount', '04', 'Service Income Account', '0401-000004'),
   (2, 'J600', 'WarrantyDays', 'Text', 'Warranty Days', '90');
-INSERT INTO mst_06_group (fldaccgroupid, fldaccgroupname, fldaccgroupnature) VALUES
-  ('0601-000001', 'Current Assets', 'Assets'),
-  ('0601-000002', 'Current Liabilities', 'Liabilities'),
-  ('0601-000003', 'Income', 'Income'),
-  ('0601-000004', 'Expenses', 'Expense');
-INSERT INTO mst_01_customer (flddebtorid, flddebtorname, flddebtortel, flddebtormobile, flddebtorremark, flddebtorledgertype, flddebtorgroup) VALUES
-  ('0101-000001', 'Al Noor Trading', '+971 4 111 1001', '+971 50 111 1001', 'Noor', 'Sub Ledger', '0601-000001'),
-  ('0101-000002', 'Blue Sky Stores', '+971 4 111 1002', '+971 50 111 1002', 'Blue Sky', 'Sub Ledger', '0601-000001'),
-  ('0101-000003', 'Cedar Supplies', '+971 6 111 1003', '+971 55 111 1003', 'Cedar', 'Sub Ledger', '0601-000001');
-INSERT INTO mst_01_customer_feature (fldftrdebtorid, fldftrsalesmanid, fldftrcreditlimit, fldvatregno) VALUES
-  ('0101-000001', '0301-000001', 50000, '100200300400003'),
-  ('0101-000002', '0301-000002', 25000, '100200300500003'),
-  ('0101-000003', '0301-000001', 10000, '');
-INSERT INTO mst_02_supplier (fldcreditorid, fldcreditorname, fldcreditortel, fldcreditormobile, fldcreditorremark) VALUES
-  ('0201-000001', 'Gulf Wholesale LLC', '+971 4 222 2001', '+971 50 222 2001', 'Gulf'),
-  ('0201-000002', 'Desert Packaging', '+971 6 222 2002', '+971 55 222 2002', 'Packaging'),
-  ('0201-000003', 'Harbour Imports', '+971 4 222 2003', '+971 52 222 2003', 'Harbour');
-INSERT INTO mst_03_employees (fldemployeeid, fldemployeename, fldemployeetel, fldemployeemobile, fldemployeeremark) VALUES
-  ('0301-000001', 'Samir Haddad', '+971 4 333 3001', '+971 50 333 3001', 'Sales'),
-  ('0301-000002', 'Maria Santos', '+971 4 333 3002', '+971 50 333 3002', 'Sales'),
-  ('0301-000003', 'Ravi Kumar', '+971 4 333 3003', '+971 55 333 3003', 'Stores');
-INSERT INTO mst_04_accounts (fldaccountid, fldaccountname, fldaccounttype, fldaccountremark) VALUES
-  ('0401-000001', 'Cash in Hand', 'Cash', 'Cash'),
-  ('0401-000002', 'Emirates Bank Current', 'Bank', 'Bank'),
-  ('0401-000003', 'Salaries Payable', 'Other', 'Salaries'),
-  ('0401-000004', 'Service Income', 'Other', 'Service'),
-  ('0401-000005', 'Sales', 'Other', 'Sales');
+INSERT INTO mst_06_group SELECT * FROM talderex_curr.mst_06_group;
+INSERT INTO mst_01_customer SELECT * FROM talderex_curr.mst_01_customer;
+INSERT INTO mst_01_customer_feature SELECT * FROM talderex_curr.mst_01_customer_feature;
+INSERT INTO mst_02_supplier SELECT * FROM talderex_curr.mst_02_supplier;
+INSERT INTO mst_03_employees SELECT * FROM talderex_curr.mst_03_employees;
+INSERT INTO mst_04_accounts SELECT * FROM talderex_curr.mst_04_accounts;
 INSERT INTO mst_01_customer_balance (fldid, fldclbal) VALUES
   ('0101-000001', 1000.0),
   ('0101-000002', 664.4),
@@ -616,32 +595,12 @@ INSERT INTO prd_05_product_balance (fldid, fldclbal) VALUES
   ('0501-000001', 96.0),
   ('0501-000002', 38.4),
   ('0501-000003', 240.0);
-INSERT INTO prd_05_product (fldproductid, fldproductname) VALUES
-  ('0501-000001', 'Mineral Water 500ml'),
-  ('0501-000002', 'Olive Oil 1L'),
-  ('0501-000003', 'Basmati Rice 5kg');
-INSERT INTO prd_05_product_unit (fldunitcode, fldunitproductid, fldunitproductunit, fldunitrelation, fldunitcost, fldunitprice, fldunitdefault, fldunitdsno) VALUES
-  ('UNT-0001', '0501-000001', 'PCS', 1, 0.5, 1.0, 'Y', 1),
-  ('UNT-0002', '0501-000001', 'CTN', 24, 11.0, 22.0, 'N', 2),
-  ('UNT-0003', '0501-000002', 'BTL', 1, 18.0, 27.5, 'Y', 1),
-  ('UNT-0004', '0501-000002', 'CTN', 12, 205.0, 320.0, 'N', 2),
-  ('UNT-0005', '0501-000003', 'BAG', 1, 32.0, 45.0, 'Y', 1);
-INSERT INTO prd_05_product_feature (fldftrproductid, fldftrpacking, fldftrinputvat, fldftroutputvat) VALUES
-  ('0501-000001', '24 x 500ml', 5, 5),
-  ('0501-000002', '12 x 1L', 5, 5),
-  ('0501-000003', '5kg bag', 5, 5);
-INSERT INTO prd_05_product_partno (fldpartnoid, fldpartnoproductid) VALUES
-  ('PN-WTR-500', '0501-000001'),
-  ('PN-OIL-1000', '0501-000002'),
-  ('PN-RCE-5000', '0501-000003');
-INSERT INTO prd_05_product_barcode (fldbarcode, fldbcodeproductid, fldbcodeunit) VALUES
-  ('6291000000011', '0501-000001', 'PCS'),
-  ('6291000000028', '0501-000001', 'CTN'),
-  ('6291000000035', '0501-000002', 'BTL'),
-  ('6291000000042', '0501-000003', 'BAG');
-INSERT INTO prd_08_stores (fldstoreid, fldstorename) VALUES
-  ('0801-000001', 'Main Store'),
-  ('0801-000002', 'Warehouse Jebel Ali');
+INSERT INTO prd_05_product SELECT * FROM talderex_curr.prd_05_product;
+INSERT INTO prd_05_product_unit SELECT * FROM talderex_curr.prd_05_product_unit;
+INSERT INTO prd_05_product_feature SELECT * FROM talderex_curr.prd_05_product_feature;
+INSERT INTO prd_05_product_partno SELECT * FROM talderex_curr.prd_05_product_partno;
+INSERT INTO prd_05_product_barcode SELECT * FROM talderex_curr.prd_05_product_barcode;
+INSERT INTO prd_08_stores SELECT * FROM talderex_curr.prd_08_stores;
 INSERT INTO prd_08_stores_balance (fldstorid, fldprodid, fldclbal) VALUES
   ('0801-000001', '0501-000001', 64.0),
   ('0801-000002', '0501-000001', 32.0),
@@ -649,11 +608,7 @@ INSERT INTO prd_08_stores_balance (fldstorid, fldprodid, fldclbal) VALUES
   ('0801-000002', '0501-000002', 14.4),
   ('0801-000001', '0501-000003', 80.0),
   ('0801-000002', '0501-000003', 160.0);
-INSERT INTO prd_05_pendingjournal (cod, store, unit, qin, qout) VALUES
-  ('0501-000001', '0801-000001', 'CTN', 2, 0),
-  ('0501-000001', '0801-000001', 'PCS', 0, 10),
-  ('0501-000002', '0801-000002', 'BTL', 0, 3),
-  ('0501-000003', '0801-000001', 'BAG', 20, 0);
+INSERT INTO prd_05_pendingjournal SELECT * FROM talderex_curr.prd_05_pendingjournal;
 INSERT INTO trn_20_salesinvoice (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
   ('2001-000001', '2025-01-15', '01', 'Posted', '01'),
   ('2001-000002', '2025-02-10', '01', 'Open', '01');
@@ -685,15 +640,4 @@ INSERT INTO trn_42_journal (mtno, mdate, mcounter, mpost, mupdateflag) VALUES
 -- rows left is marked Posted in its trn table. Account movements not yet posted: ledger the master
 -- code (01 customer, 02 supplier, 03 employee, 04 account), cod its id, dr and cr amounts.
 CREATE TABLE mst_00_pendingjournal LIKE talderex_curr.mst_00_pendingjournal;
-INSERT INTO prd_05_pendingjournal (mtno, cod, store, unit, qin, qout) VALUES
-  ('2001-000002', '0501-000002', '0801-000001', 'BTL', 0, 4),
-  ('6801-000001', '0501-000003', '0801-000002', 'BAG', 0, 5),
-  ('SR01-000001', '0501-000001', '0801-000002', 'CTN', 1, 0),
-  ('SR01-000002', '0501-000002', '0801-000001', 'BTL', 2, 0);
-INSERT INTO mst_00_pendingjournal (mtno, ledger, cod, dr, cr) VALUES
-  ('2001-000002', '01', '0101-000001', 110, 0), ('2001-000002', '04', '0401-000005', 0, 110),
-  ('4001-000002', '04', '0401-000001', 500, 0), ('4001-000002', '01', '0101-000002', 0, 500),
-  ('4101-000002', '02', '0201-000001', 800, 0), ('4101-000002', '04', '0401-000002', 0, 800),
-  ('4201-000002', '03', '0301-000002', 150, 0), ('4201-000002', '04', '0401-000003', 0, 150),
-  ('6801-000001', '01', '0101-000003', 225, 0), ('6801-000001', '04', '0401-000005', 0, 225),
-  ('J001-000001', '01', '0101-000002', 300, 0), ('J001-000001', '04', '0401-000004', 0, 300);
+INSERT INTO mst_00_pendingjournal SELECT * FROM talderex_curr.mst_00_pendingjournal;
