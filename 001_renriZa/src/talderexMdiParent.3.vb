@@ -224,7 +224,7 @@ Partial Public Class talderexMdiParent
                     If titled.ToLower <> "confirm" Then Exit Select
                     Dim filed As String = String.Empty
                     filed = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "")
-                    filed &= "\scrypt.txt"
+                    filed = IO.Path.Combine(filed, "scrypt.txt")
                     ' When the script file is missing, the click does nothing and shows no
                     ' message.
                     If (My.Computer.FileSystem.FileExists(filed) <> True) Then Exit Select

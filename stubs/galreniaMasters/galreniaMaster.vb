@@ -2,7 +2,7 @@
 ' which are not part of this source. A master menu entry's form code is its code type (01 customers,
 ' 02 suppliers, ...); the main window opens this form for it, and externalCall hands it the code that
 ' was right double-clicked in the lookup list. The form shows that code's record, read through the
-' program's own masterDetails.
+' program's own masterDetails (products, as the program's own callers do, with "CodeListProduct").
 Public Class galreniaMaster
     Inherits Form
 
@@ -26,6 +26,6 @@ Public Class galreniaMaster
 
     Private Sub showCode(ByVal code As String)
         If code = "" Then Exit Sub
-        recordGrid.DataSource = New talderexDatabaseTools().masterDetails(code, False, codeType, "", True)
+        recordGrid.DataSource = New talderexDatabaseTools().masterDetails(code, False, codeType, "", True, If(codeType = "05", "CodeListProduct", "CodeList"))
     End Sub
 End Class

@@ -121,19 +121,22 @@ Public Class MainWindowTests
     Public Sub rightDoubleClickOnALookupCodeOpensItsMasterScreenWithThatCode()
         Dim window = loggedInWindow()
         Try
-            Dim list = window.lstMasterCodeList1, box As New TextBox With {.Text = "s"}
+            Dim list = window.lstMasterCodeList1, box As New TextBox
             window.Controls.Add(box)
-            Assert.Null(New talderexDatabaseTools().masterDetails(box, True, "01"))
-            For Each row In {0, 1}
-                Dim limit = Now.AddSeconds(15)
-                Do : pump(3) : Loop While list.codeListGrid.Rows.Count < 2 AndAlso Now < limit
-                invoke(list, "codeListGrid_CellMouseDoubleClick", list.codeListGrid, New DataGridViewCellMouseEventArgs(0, row, 0, 0, New MouseEventArgs(MouseButtons.Right, 2, 0, 0, 0)))
-                pump()
-                Assert.Equal(2, window.TabForms.TabPages.Count)
-                Dim master = CType(window.TabForms.SelectedTab.Tag, Form)
-                Assert.Equal("Customers", master.Text.Trim)
-                Dim record = CType(master.Controls.OfType(Of DataGridView).Single.DataSource, DataTable)
-                Assert.Equal(list.codeListGrid(0, row).Value, record.Rows(0)("flddebtorid"))
+            For Each kind In {"01", "05"}
+                box.Text = If(kind = "01", "s", "i")
+                Assert.Null(New talderexDatabaseTools().masterDetails(box, True, kind, "", False, If(kind = "01", "CodeList", "CodeListProduct"), False, "PID"))
+                For Each row In {0, 1}
+                    Dim limit = Now.AddSeconds(15)
+                    Do : pump(3) : Loop While (list.codeListGrid.Rows.Count < 2 OrElse Not CStr(list.codeListGrid(0, row).Value).StartsWith(kind)) AndAlso Now < limit
+                    invoke(list, "codeListGrid_CellMouseDoubleClick", list.codeListGrid, New DataGridViewCellMouseEventArgs(0, row, 0, 0, New MouseEventArgs(MouseButtons.Right, 2, 0, 0, 0)))
+                    pump()
+                    Assert.Equal(If(kind = "01", 2, 3), window.TabForms.TabPages.Count)
+                    Dim master = CType(window.TabForms.SelectedTab.Tag, Form)
+                    Assert.Equal(If(kind = "01", "Customers", "Products"), master.Text.Trim)
+                    Dim record = CType(master.Controls.OfType(Of DataGridView).Single.DataSource, DataTable)
+                    Assert.Equal(list.codeListGrid(0, row).Value, record.Rows(0)(If(kind = "01", "flddebtorid", "fldproductid")))
+                Next
             Next
         Finally
             window.Close()

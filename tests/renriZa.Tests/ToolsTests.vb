@@ -74,9 +74,8 @@ Public Class ToolsTests
     <Fact>
     Public Sub runScriptExecutesItOrBacksUpWhatItNames()
         freshSettings()
-        Dim scripts = tempFolder(), backups = tempFolder()
-        Directory.CreateDirectory(scripts)
-        gv.talderexListObject(renriZaVariables.mlistInitialize, "+", "Value;" & scripts, "talderexPath", "ToolsPath")
+        Dim scripts = Path.Combine(binPath, "tools"), backups = tempFolder()
+        Assert.Equal("tools", gv.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "ToolsPath"))
         gv.talderexListObject(renriZaVariables.mlistInitialize, "+", "Value;" & backups, "talderexPath", "BackupPath")
         Dim window = startMainWindow()
         Try
@@ -91,7 +90,7 @@ Public Class ToolsTests
         Finally
             window.Close()
             Activator.CreateInstance(gv.talderexSwitch("6516", "galreniaToolsMethods")).talderexDefaultSet()
-            Directory.Delete(scripts, True)
+            File.Delete(Path.Combine(scripts, "scrypt.txt"))
             If Directory.Exists(backups) Then Directory.Delete(backups, True)
         End Try
     End Sub
