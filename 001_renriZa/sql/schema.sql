@@ -30,8 +30,8 @@ GRANT ALL PRIVILEGES ON `pre\_2025`.* TO 'talderex'@'127.0.0.1';
 -- ================================================================ system database
 USE `talderex`;
 
--- 0010 terminals: fldgroup counter no, fldid product id, fldtype version name, flddescription
--- company id, fldvalue company name
+-- 0010 terminals: fldgroup counter no, fldid product id, fldtype its editor type (Options: the
+-- companies), flddescription company id, fldvalue company name
 CREATE TABLE talderex_0010_terminal (
   mautono INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
   listsno INT NOT NULL DEFAULT 0,
@@ -97,13 +97,15 @@ CREATE TABLE talderex_0000_settings (
   deftype VARCHAR(10) NOT NULL DEFAULT ''
 ) ENGINE=InnoDB;
 INSERT INTO talderex_0010_terminal (listsno, fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES
-  (1, '01', '', 'TR', 'C001', 'Talderex Trading LLC'),
-  (2, '02', '', 'TR', 'C001', 'Talderex Trading LLC');
+  (1, '01', '', 'Options', 'C001', 'Talderex Trading LLC'),
+  (2, '02', '', 'Options', 'C001', 'Talderex Trading LLC');
 INSERT INTO talderex_0010_company (listsno, fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES
-  (1, 'TR', 'C001', '', 'Trading', 'Talderex Trading LLC');
+  (1, 'TR', 'C001', '', 'Trading', 'Talderex Trading LLC'),
+  (2, 'TR', 'C002', '', 'Trading', 'Talderex Supplies LLC');
 INSERT INTO talderex_0011_financialyear (listsno, fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES
   (1, '0011', 'FY2026', 'C001', 'Financial year 2026', 'Current Year'),
-  (2, '0011', 'FY2025', 'C001', 'Financial year 2025', 'Previous 2025');
+  (2, '0011', 'FY2025', 'C001', 'Financial year 2025', 'Previous 2025'),
+  (3, '0011', 'FY2026', 'C002', 'Financial year 2026', 'Current Year');
 INSERT INTO talderex_0019_autonumber (fldgroup, fldid, fldtype, flddescription, fldvalue) VALUES
   ('0019', '20', '01', 'Last number', '2001-000000'),
   ('0019', '21', '01', 'Last number', '2101-000000'),
@@ -328,6 +330,7 @@ INSERT INTO def_0034_defaults (listsno, fldgroup, fldid, fldtype, flddescription
   (2, '0013', 'BankAccount', '04', 'Bank Account', '0401-000002'),
   (1, '0014', 'DefaultStore', '08', 'Default Store', '0801-000001'),
   (2, '0014', 'NegativeStock', 'Boolean', 'Negative Stock', 'DISABLE'),
+  (3, '0014', 'DefaultProduct', '05', 'Default Product', '0501-000001'),
   (1, '0015', 'DefaultCustomer', '01', 'Default Customer', '0101-000001'),
   (2, '0015', 'PriceMode', 'Options', 'Price Mode', 'Retail'),
   (1, '0016', 'DefaultSupplier', '02', 'Default Supplier', '0201-000001'),
@@ -542,6 +545,7 @@ INSERT INTO def_0034_defaults (listsno, fldgroup, fldid, fldtype, flddescription
   (2, '0013', 'BankAccount', '04', 'Bank Account', '0401-000002'),
   (1, '0014', 'DefaultStore', '08', 'Default Store', '0801-000001'),
   (2, '0014', 'NegativeStock', 'Boolean', 'Negative Stock', 'DISABLE'),
+  (3, '0014', 'DefaultProduct', '05', 'Default Product', '0501-000001'),
   (1, '0015', 'DefaultCustomer', '01', 'Default Customer', '0101-000001'),
   (2, '0015', 'PriceMode', 'Options', 'Price Mode', 'Retail'),
   (1, '0016', 'DefaultSupplier', '02', 'Default Supplier', '0201-000001'),

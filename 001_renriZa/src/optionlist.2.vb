@@ -29,6 +29,7 @@ Partial Public Class optionlist
                     .Location = New Point(0, 26)
                     ' The grid starts at y 26, below the caption strip.
                     .Size = New Point(Me.Width, Me.Height - 100)
+                    .CurrentCell = Nothing
                     .DataSource = clist
                     .BackColor = Me.BackColor
                     .ForeColor = Color.Black

@@ -89,7 +89,7 @@ Partial Public Class optionlist
                 dgvCurrent.CurrentCell = restoreCell
             End If
 
-            If dgvCurrent.SelectedRows.Count > 0 Then
+            If dgvCurrent.SelectedRows.Count > 0 AndAlso dgvCurrent.Columns.Contains("fldType") Then
                 ' The option list is rebuilt for the newly selected row's type.
                 populateListd(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
             End If

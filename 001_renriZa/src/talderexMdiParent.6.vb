@@ -114,16 +114,17 @@ Partial Public Class talderexMdiParent
 
     ''' <summary>
     ''' Shows the company and its details from the defaults table, which is read into defaultTbl,
-    ''' and the terminal's company and version.
+    ''' and the terminal's company with its version from the company table.
     ''' </summary>
     Public Sub setClientDtails()
         Try
             Dim dbTools As New talderexDatabaseTools
             Dim terminalTable As String = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "0010", "", "TableTerminal", "", "")
-            Dim terminal As DataTable = dbTools.GetListTable("SELECT flddescription, fldtype FROM " & terminalTable & " WHERE fldgroup = '" & MySql.Data.MySqlClient.MySqlHelper.EscapeString(galreniaDictionary("counterNo")) & "'", 1, False)
+            Dim companyTable As String = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0010", "Company", "TableCompany", "", "")
+            Dim terminal As DataTable = dbTools.GetListTable("SELECT t.flddescription, c.fldgroup FROM " & terminalTable & " t JOIN " & companyTable & " c ON c.fldid = t.flddescription WHERE t.fldgroup = '" & MySql.Data.MySqlClient.MySqlHelper.EscapeString(galreniaDictionary("counterNo")) & "'", 1, False)
             If terminal IsNot Nothing AndAlso terminal.Rows.Count > 0 Then
                 galreniaDictionary("companyId") = terminal.Rows(0)("flddescription").ToString
-                galreniaDictionary("versionName") = terminal.Rows(0)("fldtype").ToString
+                galreniaDictionary("versionName") = terminal.Rows(0)("fldgroup").ToString
             End If
             Dim defaultsTable As String = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "0034", "", "TableDefaults", "", "")
             defaultsTable = talderexGV.talderexDatabaseName(defaultsTable.Split("_")(0), False, "") & "." & defaultsTable

@@ -42,21 +42,33 @@ Public Class SettingsEditorTests
     End Function
 
     <Fact>
-    Public Sub companyChoiceIsSavedAndRenamesTheWindow()
+    Public Sub companyChoiceIsSavedAndRenamesTheWindowAndListsItsYears()
         Dim window = loggedInWindow()
         Try
-            clickMenu(window, "0010")
-            Dim list = editor(window)
-            Assert.True(list.dgvOptions.Rows.Count > 0)
-            choose(list, CStr(list.dgvOptions.Rows(0).Cells("fldValue").Value))
-            Assert.Equal("Yes", list.tscbRetain.Text)
-            list.tsbExit.PerformClick()
-            Dim chosen = CStr(list.dgvOptions.Rows(0).Cells("fldId").Value)
-            Assert.Equal(chosen, renriZaVariables.galreniaDictionary("companyId"))
-            Assert.Equal(chosen, sql("SELECT flddescription FROM talderex.talderex_0010_terminal WHERE fldgroup = '01'"))
-            Assert.Contains(renriZaVariables.galreniaDictionary("companyName"), window.Text)
+            For Each company In {"C002", "C001"}
+                clickMenu(window, "0010")
+                Dim list = editor(window)
+                Assert.Equal("", window.tsbStatus.Text)
+                invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+                Dim companies = list.dgvOptions.Rows.Cast(Of DataGridViewRow)
+                Assert.Equal(2, companies.Count)
+                choose(list, CStr(companies.First(Function(r) CStr(r.Cells("fldId").Value) = company).Cells("fldValue").Value))
+                Assert.Equal("Yes", list.tscbRetain.Text)
+                list.tsbExit.PerformClick()
+                Assert.Equal(company, renriZaVariables.galreniaDictionary("companyId"))
+                Assert.Equal("TR", renriZaVariables.galreniaDictionary("versionName"))
+                Assert.Equal(company, sql("SELECT flddescription FROM talderex.talderex_0010_terminal WHERE fldgroup = '01'"))
+                Assert.Contains(renriZaVariables.galreniaDictionary("companyName"), window.Text)
+                clickMenu(window, "0011")
+                invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+                Dim years = list.dgvOptions.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("fldType").Value)).ToList
+                Assert.Equal(If(company = "C001", 2, 1), years.Count)
+                Assert.All(years, Sub(y) Assert.Equal(company, y))
+                list.tsbExit.PerformClick()
+            Next
         Finally
             window.Close()
+            loadSchema()
         End Try
     End Sub
 
@@ -72,6 +84,8 @@ Public Class SettingsEditorTests
             list.tsbSet.PerformClick()
             Assert.Equal("ENABLE", sql("SELECT fldvalue FROM talderex_curr.def_0034_defaults WHERE flddescription = 'Accounts Bulk Post SP'"))
             Assert.Equal("ENABLE", renriZaVariables.defaultTbl.Select("flddescription = 'Accounts Bulk Post SP'")(0)("fldvalue"))
+            clickMenu(window, "9603")
+            Assert.Equal("", window.tsbStatus.Text)
         Finally
             window.Close()
             loadSchema()
@@ -155,11 +169,19 @@ Public Class SettingsEditorTests
     End Sub
 
     <Fact>
-    Public Sub editorDragsByItsBodyAndF7StepsTheCodeType()
+    Public Sub editorDragsByItsBodyAndTheProductCodeIsFoundByItsCodeType()
         Dim window = loggedInWindow()
         Try
-            clickMenu(window, "0017")
+            clickMenu(window, "0014")
             Dim list = editor(window)
+            selectRow(list, "Default Product")
+            invoke(list, "dgvCurrent_Click", list.dgvCurrent, EventArgs.Empty)
+            Assert.True(list.cmbCodeType.Visible)
+            Assert.Equal("Mineral Water 500ml", list.mName.Text)
+            list.bCode.Text = "0501-000002"
+            invoke(list, "bcode_Validating", list.bCode, New System.ComponentModel.CancelEventArgs)
+            Assert.Equal("Olive Oil 1L", list.mName.Text)
+            Assert.Equal("0501-000002", list.mcode.Text)
             Dim start = list.Location
             invoke(list, "optionlist_MouseDown", list, New MouseEventArgs(MouseButtons.Left, 1, 10, 5, 0))
             invoke(list, "optionlist_MouseMove", list, New MouseEventArgs(MouseButtons.Left, 0, 14, 8, 0))
