@@ -27,6 +27,7 @@ Partial Public Class talderexMdiParent
             End If
             '-------------------------------------------------------------------------------- Mark Menu Spctr 
             markEditMenu(menuSpec, True)
+            setFavouriteMenuPnl("Recent")
             '-------------------------------------------------------------------------------- 
             Dim talderexFormName As String = menuSpec.fldValue.Split(",")(2)
             '-------------------------------------------------------------------------------- 

@@ -95,6 +95,7 @@ Partial Public Class talderexMdiParent
                 setGroupMenuPnl(menuItem)
             Next
             setFavouriteMenuPnl()
+            pnlHome.Visible = TabForms.SelectedTab Is tabHome
             tsbDateTime.Text = Now.ToString("dd/MM/yyyy HH:mm")
         Catch ex As Exception
             talderexErrorHandler(ex)
@@ -171,7 +172,8 @@ Partial Public Class talderexMdiParent
 
     ''' <summary>
     ''' Each module form shown in the window gets a tab holding it in its Tag; the tab goes when the
-    ''' form closes, and choosing a tab brings its form forward.
+    ''' form closes, and choosing a tab brings its form forward. The Home Page tab shows pnlHome once
+    ''' the user's menus are built.
     ''' </summary>
     Private Sub talderexMdiParent_MdiChildActivate(sender As Object, e As EventArgs) Handles Me.MdiChildActivate
         Dim child As Form = ActiveMdiChild
@@ -186,6 +188,7 @@ Partial Public Class talderexMdiParent
     End Sub
 
     Private Sub TabForms_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabForms.SelectedIndexChanged
+        pnlHome.Visible = TabForms.SelectedTab Is tabHome AndAlso menulist.Count > 0
         Dim child As Form = TryCast(TabForms.SelectedTab?.Tag, Form)
         If child IsNot Nothing AndAlso Not child.IsDisposed Then child.Activate()
     End Sub

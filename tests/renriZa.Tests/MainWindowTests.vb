@@ -7,6 +7,7 @@ Public Class MainWindowTests
         Dim window = loggedInWindow()
         Try
             Assert.Equal(5, window.MenuStrip1.Items.Count)
+            Assert.True(window.pnlHome.Visible)
             Assert.True(window.pnlExpandMainMenu.Controls.Count >= 5)
             Assert.True(window.pnlMasters.Controls.Count > 1)
             Assert.Contains("Terminal: 01", window.Text)
@@ -25,6 +26,7 @@ Public Class MainWindowTests
             Dim shown = answering(Sub() clickLogin(window), loginAs("admin/wrong"))
             Assert.Contains("Invalid User Id / Password", shown)
             Assert.Empty(window.MenuStrip1.Items)
+            Assert.False(window.pnlHome.Visible)
         Finally
             window.Close()
         End Try
@@ -78,6 +80,12 @@ Public Class MainWindowTests
         Assert.Equal("Add " & label.Text & " to favourite", menuLink.Items(0).Text)
         menuLink.Items(0).PerformClick()
         Assert.True(window.pnlFavourite.Controls.OfType(Of Label).Any(Function(x) x.Text = label.Text))
+        For Each code In {"0023", "0010"}
+            answering(Sub() clickMenu(window, code))
+        Next
+        Dim recent = window.pnlRecent.Controls.OfType(Of Label).Select(Function(x) x.Text).ToList
+        Assert.Contains("Company Profile", recent)
+        Assert.Contains("Test Connection", recent)
         window.Close()
 
         renriZaVariables.settingsPath = folder
@@ -105,8 +113,10 @@ Public Class MainWindowTests
             pump()
             Assert.Equal(2, window.TabForms.TabPages.Count)
             Assert.Equal(FormWindowState.Maximized, CType(window.TabForms.TabPages(1).Tag, Form).WindowState)
+            Assert.False(window.pnlHome.Visible)
             Dim closeButton As New Button With {.BackColor = Color.DeepSkyBlue}
             window.TabForms.SelectedIndex = 0
+            Assert.True(window.pnlHome.Visible)
             invoke(window, "TabForms_CloseButtonClick", closeButton, New System.ComponentModel.CancelEventArgs)
             window.TabForms.SelectedIndex = 1
             invoke(window, "TabForms_CloseButtonClick", closeButton, New System.ComponentModel.CancelEventArgs)
