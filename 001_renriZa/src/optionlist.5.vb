@@ -153,8 +153,9 @@ Partial Public Class optionlist
     Private Sub dgvOptions_LostFocus(sender As Object, e As System.EventArgs) Handles dgvOptions.LostFocus
         Try
             ' An option choice is committed only here, on any loss of focus. Both grids need a
-            ' selected row.
-            dgvCurrent(dgvCurrent.Columns("fldValue").Index, dgvCurrent.SelectedRows(0).Index).Value = dgvOptions(dgvOptions.Columns("fldValue").Index, dgvOptions.SelectedRows(0).Index).Value
+            ' selected row; under Mono a hidden editor keeps the focus until the next one rebinds
+            ' its options, which then have none.
+            If dgvOptions.SelectedRows.Count > 0 Then dgvCurrent(dgvCurrent.Columns("fldValue").Index, dgvCurrent.SelectedRows(0).Index).Value = dgvOptions(dgvOptions.Columns("fldValue").Index, dgvOptions.SelectedRows(0).Index).Value
             dgvOptions.BackgroundColor = DefaultBackColor
         Catch ex As Exception : renriZaVariables.talderexErrorHandler(ex)
         Finally

@@ -65,6 +65,10 @@ Public Class SettingsEditorTests
                 Assert.Equal(If(company = "C001", 2, 1), years.Count)
                 Assert.All(years, Sub(y) Assert.Equal(company, y))
                 list.tsbExit.PerformClick()
+                clickMenu(window, "0012")
+                invoke(list, "dgvOptions_LostFocus", list.dgvOptions, EventArgs.Empty) ' as Mono raises it, once the options are rebound
+                Assert.Equal("", window.tsbStatus.Text)
+                list.tsbExit.PerformClick()
             Next
         Finally
             window.Close()
