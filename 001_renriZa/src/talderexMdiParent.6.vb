@@ -122,8 +122,13 @@ Partial Public Class talderexMdiParent
             Dim dbTools As New talderexDatabaseTools
             Dim terminalTable As String = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "0010", "", "TableTerminal", "", "")
             Dim companyTable As String = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(dlistRalviria, "=", "Value", "0010", "Company", "TableCompany", "", "")
-            Dim terminal As DataTable = dbTools.GetListTable("SELECT t.flddescription, c.fldgroup FROM " & terminalTable & " t JOIN " & companyTable & " c ON c.fldid = t.flddescription WHERE t.fldgroup = '" & MySql.Data.MySqlClient.MySqlHelper.EscapeString(galreniaDictionary("counterNo")) & "'", 1, False)
-            If terminal IsNot Nothing AndAlso terminal.Rows.Count > 0 Then
+            Dim terminal As New DataTable
+            Using conn As MySql.Data.MySqlClient.MySqlConnection = talderexGV.talderexDbsConnection(False), cmd As New MySql.Data.MySqlClient.MySqlCommand("SELECT t.flddescription, c.fldgroup FROM " & terminalTable & " t JOIN " & companyTable & " c ON c.fldid = t.flddescription WHERE t.fldgroup = @counterNo", conn)
+                conn.Open()
+                cmd.Parameters.AddWithValue("@counterNo", galreniaDictionary("counterNo"))
+                terminal.Load(cmd.ExecuteReader)
+            End Using
+            If terminal.Rows.Count > 0 Then
                 galreniaDictionary("companyId") = terminal.Rows(0)("flddescription").ToString
                 galreniaDictionary("versionName") = terminal.Rows(0)("fldgroup").ToString
             End If
