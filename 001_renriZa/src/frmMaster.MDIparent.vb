@@ -70,21 +70,21 @@ Partial Public Class talderexMdiParent
                                 tolog = talderexClassObject.GetMethod("trialPostingAccounts").Invoke(talderexObject, {generalStringVar})
                             End If
                         Case "6801"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Textile Bulk Post SP'", False)
                             If spAccountsPost = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spTextilePost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 tolog = talderexClassObject.GetMethod("bulkPostingBooking").Invoke(talderexObject, Nothing)
                             End If
                         Case "SR01"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Serial Bulk Post SP'", False)
                             If spAccountsPost = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spSerialPost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 tolog = talderexClassObject.GetMethod("bulkPostingSerial").Invoke(talderexObject, Nothing)
                             End If
                         Case "J001"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Service Bulk Post SP'", False)
                             ' This job has no in-code method. When the setting is not "ENABLE",
                             ' nothing runs and the result stays empty.
                             If spAccountsPost = "ENABLE" Then

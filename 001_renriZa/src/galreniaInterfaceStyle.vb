@@ -9,8 +9,9 @@ Public Class galreniaInterfaceStyle
             Dim ctrl As Control = CType(sender, Control)
             If ctrl.Width <= 0 Or ctrl.Height <= 0 Then Exit Sub
             Dim rect As New Rectangle(0, 0, ctrl.Width, ctrl.Height)
-            Dim brush As New LinearGradientBrush(rect, _paintColor1, _paintColor2, LinearGradientMode.ForwardDiagonal)
-            e.Graphics.FillRectangle(brush, rect)
+            Using brush As New LinearGradientBrush(rect, _paintColor1, _paintColor2, LinearGradientMode.ForwardDiagonal)
+                e.Graphics.FillRectangle(brush, rect)
+            End Using
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally

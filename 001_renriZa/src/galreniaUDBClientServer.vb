@@ -50,6 +50,7 @@ Public Class galreniaUDBClientServer
     End Sub
     Public Sub sendData(ByVal sendStr As String, ByVal sendAddress As String)
         Try
+            sendingClient?.Close()
             InitializeSender()
             sendingClient.Connect(sendAddress, portNo)
             Dim sendBytes As Byte() = Encoding.ASCII.GetBytes(sendStr)

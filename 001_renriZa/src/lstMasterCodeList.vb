@@ -219,7 +219,7 @@ Public Class lstMasterCodeList
                     ' bound.
                     If Not bw.IsBusy Then
                         lblLoading.Visible = True
-                        bw.RunWorkerAsync()
+                        bw.RunWorkerAsync(searchText.Text)
 
                     End If
 
@@ -523,9 +523,9 @@ Public Class lstMasterCodeList
                 Case Windows.Forms.MouseButtons.Left
                     Dim masterid As String = String.Empty
                     If codeListGrid.Visible = True AndAlso codeListGrid.SelectedRows.Count > 0 Then
-                        ' Double-click returns column 0 for every list type, or an empty string
-                        ' when nothing is selected.
-                        masterid = codeListGrid.Rows(codeListGrid.SelectedRows(0).Index).Cells(0).Value
+                        ' Double-click returns the code as Enter does (column 1 in Locate lists,
+                        ' else column 0), or an empty string when nothing is selected.
+                        masterid = codeListGrid.Rows(codeListGrid.SelectedRows(0).Index).Cells(If(listType = "CodeListLocate", 1, 0)).Value
                     End If
                     assignIdControl(masterid)
                 Case Windows.Forms.MouseButtons.Right
@@ -827,7 +827,7 @@ Public Class lstMasterCodeList
                 e.Cancel = True
                 Exit Sub
             Else
-                selectRecords(searchText.Text)
+                selectRecords(e.Argument)
             End If
 
         Catch ex As Exception

@@ -57,9 +57,8 @@ Partial Public Class optionlist
                 Dim tempId As String = String.Empty
                 If dgvCurrent.SelectedRows.Count > 0 Then
                     tempId = dgvCurrent.Rows(dgvCurrent.SelectedRows(0).Index).Cells("fldId").Value
-                Else
-                    ' With no selected row the first row's id is used. An empty list makes Rows(0)
-                    ' throw, so the read returns False.
+                ElseIf dgvCurrent.Rows.Count > 0 Then
+                    ' With no selected row the first row's id is used; an empty list keeps it empty.
                     tempId = dgvCurrent.Rows(0).Cells("fldId").Value
                 End If
 

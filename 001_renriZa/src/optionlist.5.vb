@@ -12,8 +12,8 @@ Partial Public Class optionlist
 
                 Case Keys.Enter
                     ' Pressing Enter in a grid moves its current cell down a row, so the cell is
-                    ' saved here and put back by the next SelectionChanged.
-                    CurrentcelWasEndEdit = dgvCurrent.CurrentCell
+                    ' saved here and put back by the next SelectionChanged; on the last row it stays.
+                    If dgvCurrent.CurrentCell.RowIndex < dgvCurrent.Rows.Count - 1 Then CurrentcelWasEndEdit = dgvCurrent.CurrentCell
                     ' The fldType of the selected row picks the editor. With no selected row this
                     ' throws and the error handler takes it.
                     Dim val = dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value.ToString.ToLower

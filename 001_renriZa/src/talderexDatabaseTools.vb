@@ -472,8 +472,8 @@ Public Class talderexDatabaseTools
                             fieldStr &= ",fldclbal"
                         End If
                 End Select
-                '' put the full id back into the control when a record was found
-                If idValue.Split("-").Count = 1 Then
+                '' put the full id back into the control when a record was found by a counter.number id
+                If idValue.Split("-").Count = 1 AndAlso fldValue.Length > 0 Then
                     If objectValue IsNot Nothing Then
                         If TypeOf (idcontrol) Is Control Then
                             idcontrol.text = fldValue
@@ -551,16 +551,17 @@ Public Class talderexDatabaseTools
                     queryStr = queryStr & " AND mpost <> 'Closed'"
                 End If
 
-                Dim conn As MySqlConnection = talderexGV.talderexDbsConnection(False)
-                conn.Open()
-                Dim iCmnd As New MySqlCommand(queryStr, conn)
-                iCmnd.Parameters.AddWithValue("@counterNo", galreniaDictionary("counterNo"))
-                Dim valueObt = iCmnd.ExecuteScalar
-                If Not IsDBNull(valueObt) Then
-                    autoIdValue = CLng(valueObt)
-                End If
-                iCmnd.Dispose()
-                conn.Close()
+                Using conn As MySqlConnection = talderexGV.talderexDbsConnection(False)
+                    conn.Open()
+                    Dim iCmnd As New MySqlCommand(queryStr, conn)
+                    iCmnd.Parameters.AddWithValue("@counterNo", galreniaDictionary("counterNo"))
+                    Dim valueObt = iCmnd.ExecuteScalar
+                    If Not IsDBNull(valueObt) Then
+                        autoIdValue = CLng(valueObt)
+                    End If
+                    iCmnd.Dispose()
+                    conn.Close()
+                End Using
                 Select Case lastORnew.ToLower
                     Case "New".ToLower
                         If autoIdValue = 0 Then
@@ -728,17 +729,18 @@ Public Class talderexDatabaseTools
                         End If
                 End Select
                 ''!-open connection
-                Dim objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
-                objConnection.Open()
+                Using objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
+                    objConnection.Open()
 
-                ''!-application command object. 
-                Dim comd As MySqlCommand = New MySqlCommand(strSQLscalar, objConnection)
-                ''!-return the object field 
-                returnValue = comd.ExecuteScalar()
-                ''!-dispose command object. 
-                comd.Dispose()
-                ''!-close connection
-                objConnection.Close()
+                    ''!-application command object. 
+                    Dim comd As MySqlCommand = New MySqlCommand(strSQLscalar, objConnection)
+                    ''!-return the object field 
+                    returnValue = comd.ExecuteScalar()
+                    ''!-dispose command object. 
+                    comd.Dispose()
+                    ''!-close connection
+                    objConnection.Close()
+                End Using
             Catch ex As Exception
                 talderexErrorHandler(ex)
             End Try
@@ -756,17 +758,18 @@ Public Class talderexDatabaseTools
             Dim returnValue As Object = Nothing
             Try
                 ''!-open connection
-                Dim objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
-                objConnection.Open()
+                Using objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
+                    objConnection.Open()
 
-                ''!-application command object. 
-                Dim comd As MySqlCommand = New MySqlCommand(queryStr, objConnection)
-                ''!-return the object field 
-                returnValue = comd.ExecuteScalar()
-                ''!-dispose command object. 
-                comd.Dispose()
-                ''!-close connection
-                objConnection.Close()
+                    ''!-application command object. 
+                    Dim comd As MySqlCommand = New MySqlCommand(queryStr, objConnection)
+                    ''!-return the object field 
+                    returnValue = comd.ExecuteScalar()
+                    ''!-dispose command object. 
+                    comd.Dispose()
+                    ''!-close connection
+                    objConnection.Close()
+                End Using
             Catch ex As Exception
                 talderexErrorHandler(ex)
             End Try
@@ -884,40 +887,41 @@ Public Class talderexDatabaseTools
             Dim returnTable As DataTable
             Try
                 Dim objCommand As New MySqlCommand
-                Dim objConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
-                objConnection.Open()
-                objCommand.CommandText = queryStr
-                objCommand.Connection = objConnection
-                objCommand.CommandType = CommandType.Text
-                Dim dr As MySqlDataReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                Using objConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
+                    objConnection.Open()
+                    objCommand.CommandText = queryStr
+                    objCommand.Connection = objConnection
+                    objCommand.CommandType = CommandType.Text
+                    Dim dr As MySqlDataReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
 
-                Dim dtColumns As DataTable = dr.GetSchemaTable()
-                If dtColumns IsNot Nothing Then
-                    For Each schemaRow As DataRow In dtColumns.Rows
-                        Dim column As New DataColumn()
-                        column.DataType = DirectCast(schemaRow("DataType"), Type)
-                        With column
-                            .ColumnName = Convert.ToString(schemaRow("ColumnName"))
-                            .Unique = CBool(schemaRow("IsUnique"))
-                            .AllowDBNull = CBool(schemaRow("AllowDBNull"))
-                            .AutoIncrement = CBool(schemaRow("IsAutoIncrement"))
-                        End With
-                        lTable.Columns.Add(column)
-                    Next
-                End If
-                Dim row As DataRow
-                While dr.Read()
-                    row = lTable.NewRow()
-                    For intCount As Integer = 0 To lTable.Columns.Count - 1
-                        row(lTable.Columns(intCount)) = dr(intCount)
-                    Next
-                    lTable.Rows.Add(row)
-                End While
-                objCommand = Nothing
-                dr.Close()
-                ''!-close connection to database. 
-                objConnection.Close()
-                objConnection.Dispose()
+                    Dim dtColumns As DataTable = dr.GetSchemaTable()
+                    If dtColumns IsNot Nothing Then
+                        For Each schemaRow As DataRow In dtColumns.Rows
+                            Dim column As New DataColumn()
+                            column.DataType = DirectCast(schemaRow("DataType"), Type)
+                            With column
+                                .ColumnName = Convert.ToString(schemaRow("ColumnName"))
+                                .Unique = CBool(schemaRow("IsUnique"))
+                                .AllowDBNull = CBool(schemaRow("AllowDBNull"))
+                                .AutoIncrement = CBool(schemaRow("IsAutoIncrement"))
+                            End With
+                            lTable.Columns.Add(column)
+                        Next
+                    End If
+                    Dim row As DataRow
+                    While dr.Read()
+                        row = lTable.NewRow()
+                        For intCount As Integer = 0 To lTable.Columns.Count - 1
+                            row(lTable.Columns(intCount)) = dr(intCount)
+                        Next
+                        lTable.Rows.Add(row)
+                    End While
+                    objCommand = Nothing
+                    dr.Close()
+                    ''!-close connection to database. 
+                    objConnection.Close()
+                    objConnection.Dispose()
+                End Using
                 returnTable = lTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
@@ -943,17 +947,18 @@ Public Class talderexDatabaseTools
             Try
                 Dim objCommand As New MySqlCommand
                 Dim objReader As MySqlDataReader
-                Dim objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
-                objConnection.Open()
-                objCommand.CommandText = queryStr
-                objCommand.Connection = objConnection
-                objCommand.CommandType = CommandType.Text
-                objReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                lTable.Load(objReader)
-                objCommand = Nothing
-                objReader.Close()
-                objConnection.Close()
-                objConnection.Dispose()
+                Using objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
+                    objConnection.Open()
+                    objCommand.CommandText = queryStr
+                    objCommand.Connection = objConnection
+                    objCommand.CommandType = CommandType.Text
+                    objReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                    lTable.Load(objReader)
+                    objCommand = Nothing
+                    objReader.Close()
+                    objConnection.Close()
+                    objConnection.Dispose()
+                End Using
                 returnTable = lTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
@@ -970,17 +975,18 @@ Public Class talderexDatabaseTools
             Try
                 Dim objCommand As New MySqlCommand
                 Dim objReader As MySqlDataReader
-                Dim objConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
-                objConnection.Open()
-                objCommand.CommandText = queryStr
-                objCommand.Connection = objConnection
-                objCommand.CommandType = CommandType.Text
-                objReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
-                lTable.Load(objReader)
-                objCommand = Nothing
-                objReader.Close()
-                objConnection.Close()
-                objConnection.Dispose()
+                Using objConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
+                    objConnection.Open()
+                    objCommand.CommandText = queryStr
+                    objCommand.Connection = objConnection
+                    objCommand.CommandType = CommandType.Text
+                    objReader = objCommand.ExecuteReader(CommandBehavior.CloseConnection)
+                    lTable.Load(objReader)
+                    objCommand = Nothing
+                    objReader.Close()
+                    objConnection.Close()
+                    objConnection.Dispose()
+                End Using
                 returnTable = lTable
             Catch ex As Exception
                 talderexErrorHandler(ex)

@@ -182,12 +182,13 @@ Partial Public Class talderexMdiParent
                     End Select
 
                     bw.WorkerReportsProgress = True
-                    If bw.IsBusy <> True Then
+                    If talderexMessage.DialogResult = Windows.Forms.DialogResult.Yes AndAlso bw.IsBusy <> True Then
                         tsbPg.Value = 0
                         galreniaDictionary("statusString") = menuSpec.fldId
                         Cursor.Current = Cursors.WaitCursor
                         bw.RunWorkerAsync()
                     End If
+                    talderexMessage.Close()
                 Case "0033"
                     '--------------------------------------------------------------------------- 
                     mdiFrmCall(0) = talderexFormName
@@ -279,8 +280,9 @@ Partial Public Class talderexMdiParent
                             userSpec.fldValue = talderexMessage.talderexMsgString(4)
                             doRet = True
                         Case Else
-                            ' Any answer but Yes leaves the method without closing the dialog
-                            ' and without the reset at the end.
+                            ' Any answer but Yes closes the dialog and leaves the method without
+                            ' the reset at the end.
+                            talderexMessage.Close()
                             Exit Sub
                     End Select
                     If doRet Then

@@ -30,7 +30,7 @@ Partial Public Class talderexMdiParent
             Select Case listName
                 Case "Recent"
                 Case Else
-                    pnlFavourite.Controls.Clear()
+                    Do While pnlFavourite.Controls.Count > 0 : pnlFavourite.Controls(0).Dispose() : Loop
                     Dim favButton As New Button
                     With favButton
                         .Text = "Favourite Files"
@@ -52,7 +52,7 @@ Partial Public Class talderexMdiParent
             Select Case listName
                 Case "Favourite"
                 Case Else
-                    pnlRecent.Controls.Clear()
+                    Do While pnlRecent.Controls.Count > 0 : pnlRecent.Controls(0).Dispose() : Loop
                     Dim recentButton As New Button
                     With recentButton
                         .Text = "Recent Files"
@@ -393,7 +393,7 @@ Partial Public Class talderexMdiParent
             setButtonStyle(btnExpandMenuSide, True)
 
             ' The panel is cleared first so that a rebuild does not stack duplicate heads.
-            pnlExpandMainMenu.Controls.Clear()
+            Do While pnlExpandMainMenu.Controls.Count > 0 : pnlExpandMainMenu.Controls(0).Dispose() : Loop
 
             'Sorts the menu items 
             Dim listMenu = (From menuD In menulist

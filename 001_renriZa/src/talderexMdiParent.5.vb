@@ -174,11 +174,11 @@ Partial Public Class talderexMdiParent
         Try
             ' The Home Page tab can never be closed. Other tabs close only when the button is
             ' DeepSkyBlue and the form stored in the tab's Tag doesn't have
-            ' AccessibleDefaultActionDescription set to "false", ignoring case.
+            ' AccessibleDefaultActionDescription set to "false", ignoring case; one never set closes.
             If TabForms.SelectedTab.Text.Trim <> "Home Page" Then
                 If CType(sender, Button).BackColor = Color.DeepSkyBlue Then
                     Dim tempForm As Form = TabForms.SelectedTab.Tag
-                    If tempForm.AccessibleDefaultActionDescription.ToLower <> "False".ToLower Then
+                    If (tempForm.AccessibleDefaultActionDescription & "").ToLower <> "False".ToLower Then
                         tempForm.Close()
                     Else
                         e.Cancel = True

@@ -95,7 +95,7 @@ Public Class talderexReSize
 
 
                 If TypeOf (CtlArray.Item(i)) Is MenuStrip Then
-                ElseIf TypeOf (CtlArray.Item(i)) Is Panel And CtlArray.Item(i).parent IsNot Me And CtlArray.Item(i) IsNot Me Then
+                ElseIf TypeOf (CtlArray.Item(i)) Is Panel And CtlArray.Item(i).parent IsNot WForm And CtlArray.Item(i) IsNot WForm Then
                 Else
 
                     With CtlArray.Item(i)

@@ -54,6 +54,10 @@ Public Class LookupTests
             Assert.Equal("Cash in Hand", db.masterDetails("0401-000001", False, "04"))
             Assert.Equal("Mineral Water 500ml", db.masterDetails("UNT-0002", False, "05", "", False, "CodeListProduct", False, "UID"))
             Assert.Equal("CTN", db.masterDetails("6291000000028", False, "05", "", True, "CodeListProduct", True, "BNO").Rows(0)("fldunitproductunit"))
+            ' a found code without "-" or "." stays in the box
+            box.Text = "6291000000028"
+            Assert.NotNull(db.masterDetails(box, True, "05", "", False, "CodeListProduct", False, "BNO"))
+            Assert.Equal("6291000000028", box.Text)
             ' counter.number is expanded with the number format and the box gets the full id
             box.Text = "01.3"
             Assert.Equal("Cedar Supplies", db.masterDetails(box, True, "Ledger01"))
@@ -128,6 +132,10 @@ Public Class LookupTests
             lookup(list, box, "Ledger01", "CodeListLedger")
             Assert.Equal("+971 50 111 1002", list.codeListGrid.Rows(0).Cells(0).Value)
             key(list, Keys.Enter)
+            Assert.Equal("0101-000002", box.Text)
+            box.Text = "sky"
+            lookup(list, box, "Ledger01", "CodeListLedger")
+            invoke(list, "codeListGrid_CellMouseDoubleClick", list.codeListGrid, mouse(MouseButtons.Left))
             Assert.Equal("0101-000002", box.Text)
         End Using
     End Sub
@@ -296,9 +304,10 @@ Public Class LookupTests
         Dim button As New Button With {.Bounds = New Rectangle(10, 10, 100, 20)}, panel As New Panel, inner As New Button With {.Bounds = New Rectangle(5, 5, 20, 10)}
         panel.Controls.Add(inner)
         form.Controls.AddRange({button, panel})
-        ' the screen is 1280 x 1024: twice the form each way; a panel keeps its size, its children grow
+        ' the screen is 1280 x 1024: twice the form each way, for a panel on the form and its children
         Assert.Equal({"Resize"}, answering(Sub() Call New talderexReSize().resize_Form(form)))
         Assert.Equal(New Rectangle(20, 20, 200, 40), button.Bounds)
+        Assert.Equal(New Size(400, 200), panel.Size)
         Assert.Equal(New Rectangle(10, 10, 40, 20), inner.Bounds)
         Dim style As New galreniaInterfaceStyle With {.gradientColor1 = Color.Red, .gradientColor2 = Color.Blue}
         Using picture As New Bitmap(100, 100), g = Graphics.FromImage(picture)

@@ -119,6 +119,7 @@ Public Class MainWindowTests
             Assert.True(window.pnlHome.Visible)
             invoke(window, "TabForms_CloseButtonClick", closeButton, New System.ComponentModel.CancelEventArgs)
             window.TabForms.SelectedIndex = 1
+            CType(window.TabForms.TabPages(1).Tag, Form).AccessibleDefaultActionDescription = Nothing
             invoke(window, "TabForms_CloseButtonClick", closeButton, New System.ComponentModel.CancelEventArgs)
             pump()
             Assert.Equal("tabHome", window.TabForms.TabPages.Cast(Of TabPage).Single.Name)

@@ -92,6 +92,10 @@ Public Class PostingTests
             Assert.Equal(shown("DISABLE").Take(4).Select(Function(s) s & " (stored procedure)"), shown("ENABLE").Take(4))
             Assert.Equal("", shown("DISABLE")(4))
             Assert.Equal("Service posting: posted 2 journal rows to 2 ledgers; 1 transactions fully posted (stored procedure)", shown("ENABLE")(4))
+            ' booking posting follows its own setting, not the trial balance's
+            loadSchema()
+            sql("UPDATE talderex_curr.def_0034_defaults SET fldvalue = 'ENABLE' WHERE flddescription = 'Trial Balance Post SP'")
+            Assert.Equal(shown("DISABLE")(2), post(window, "6801"))
         Finally
             window.Close()
             loadSchema()

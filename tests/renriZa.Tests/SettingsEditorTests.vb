@@ -167,6 +167,8 @@ Public Class SettingsEditorTests
             selectRow(list, "Listing Title").Cells("fldValue").Value = "unsaved"
             list.tsbdefault.PerformClick()
             Assert.Equal("InfoPlus Listing", selectRow(list, "Listing Title").Cells("fldValue").Value)
+            ' a group without entries still opens
+            Assert.Equal("True", New renriZaVariables().talderexCustomOptions("custom", "0099", "", 0, Nothing, ""))
         Finally
             window.Close()
         End Try

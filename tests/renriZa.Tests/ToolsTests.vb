@@ -12,10 +12,18 @@ Public Class ToolsTests
         Return Path.Combine(Path.GetTempPath(), "renriZa-" & Guid.NewGuid.ToString("N"))
     End Function
 
-    Private Sub clickMenu(ByVal window As talderexMdiParent, ByVal code As String, ByVal confirmation As String)
+    ' backupFolder: the BackUp dialog's path, given with Yes; without it the dialog is cancelled.
+    Private Sub clickMenu(ByVal window As talderexMdiParent, ByVal code As String, ByVal confirmation As String, Optional ByVal backupFolder As String = "")
         answering(Sub() window.ClickHandler(New Label With {.Tag = New talderexRAFiles With {.fldId = code, .fldValue = "0,Enable," & code & ","}}, EventArgs.Empty),
                   Function(dialog)
-                      If Not typing(confirmation)(dialog) Then dialog.Close() ' the folder dialog: Cancel
+                      If TypeOf dialog Is talderexMessage Then
+                          Dim button = CType(dialog.Controls.Find(If(backupFolder = "", "btnCancel", "btnYes"), True)(0), Button)
+                          dialog.Controls.Find("backPathTxt_Border", True)(0).Text = backupFolder
+                          button.Focus()
+                          dialog.BeginInvoke(New Action(AddressOf button.PerformClick))
+                      ElseIf Not typing(confirmation)(dialog) Then
+                          dialog.Close() ' the folder dialog: Cancel
+                      End If
                       Return True
                   End Function)
         While CType(field(window, "_bw"), ComponentModel.BackgroundWorker).IsBusy
@@ -40,6 +48,17 @@ Public Class ToolsTests
             Assert.Equal(original, sql(customer))
             Directory.Delete(folder, True)
         Next
+        ' from the menu: the dialog's choice is backed up, and a cancelled choice runs nothing
+        Dim window = startMainWindow(), chosen = tempFolder()
+        Try
+            clickMenu(window, "0032", "confirm", chosen)
+            Assert.Equal("BackUp done: 1 databases in " & chosen, window.tsbStatus.Text)
+            Directory.Delete(chosen, True)
+            clickMenu(window, "0032", "confirm")
+            Assert.False(Directory.Exists(chosen))
+        Finally
+            window.Close()
+        End Try
     End Sub
 
     <Fact>
