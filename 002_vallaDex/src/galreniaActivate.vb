@@ -18,7 +18,7 @@ Public Class galreniaActivate
     Dim userSpec As talderexRAFiles           'renriZa
     Dim trnType As String                'renriZa
     Private systemDetail, activateDetail As galreniaActivateItem
-    Private WithEvents UDBcsClass As galreniaUDBClientServer
+    Private WithEvents UDPcsClass As galreniaUDPClientServer
 
     ''' <summary>
     ''' Called by the main window through CreateInstance with the menu call, the user and the menu
@@ -32,8 +32,8 @@ Public Class galreniaActivate
         sysD = New galreniaSystemPara
         cPnl = New cPanelClass
         galreniaIStyle = New galreniaInterfaceStyle
-        UDBcsClass = New galreniaUDBClientServer
-        UDBcsClass.initializeClientServer()
+        UDPcsClass = New galreniaUDPClientServer
+        UDPcsClass.initializeClientServer()
     End Sub
 
 #Region "Activate"
@@ -686,7 +686,7 @@ Public Class galreniaActivate
                                                                            "," & systemDetail.systemPath & "~" & systemDetail.systemPath & _
                                                                             "," & systemDetail.systemType & "~" & systemDetail.systemType & _
                                                                             "," & systemDetail.entryId & "~" & systemDetail.entryId
-            UDBcsClass.sendData(mMessage, mServer)
+            UDPcsClass.sendData(mMessage, mServer)
         Catch ex As Exception
             talderexErrorHandler(ex)
         Finally

@@ -198,7 +198,7 @@ Public Class ActivationTests
             dict("systemType") = "SERVER"
             Assert.Equal("Cannot Activate Client!", listenerSays(request))
             Dim validateRequest = Environment.MachineName & "~ValidateClientWithServerRequest" & String.Concat(Enumerable.Repeat(",a~b", 17))
-            Assert.Equal("Validation with Server Failed!", listenerSays(Sub() Call New galreniaUDBClientServer().sendData(validateRequest, "localhost")))
+            Assert.Equal("Validation with Server Failed!", listenerSays(Sub() Call New galreniaUDPClientServer().sendData(validateRequest, "localhost")))
         Finally
             window.Close()
         End Try

@@ -3,7 +3,7 @@ Imports System.Threading
 Imports System.Net
 Imports System.Net.Sockets
 
-Public Class galreniaUDBClientServer
+Public Class galreniaUDPClientServer
     Dim talderexGV As New renriZaVariables
     Private Shared portNo As Integer = 11000
     Private receivingClient As UdpClient
@@ -11,7 +11,7 @@ Public Class galreniaUDBClientServer
     Private receivingThread As Thread
     Private closing As Boolean = False
     'custom server response customevent declaration
-    Public Event galreniaUDBResponse(ByVal ValidateFlagOf As String)
+    Public Event galreniaUDPResponse(ByVal ValidateFlagOf As String)
 
     Public Sub initializeClientServer()
         Try
@@ -45,7 +45,7 @@ Public Class galreniaUDBClientServer
         Finally
         End Try
     End Sub
-    Public Sub UDBCSClose()
+    Public Sub UDPCSClose()
 
     End Sub
     Public Sub sendData(ByVal sendStr As String, ByVal sendAddress As String)
@@ -121,10 +121,10 @@ Public Class galreniaUDBClientServer
                 End If
             ElseIf msgHeader = "ValidateClientWithServerOK" Then
                 'flag this to complete record check on call line
-                RaiseEvent galreniaUDBResponse("ValidateClientWithServerOK")
+                RaiseEvent galreniaUDPResponse("ValidateClientWithServerOK")
             ElseIf msgHeader = "ValidateClientWithServerNotOK" Then
                 MessageBox.Show("Validation with Server Failed!", renriZaVariables.galreniaDictionary.Item("messageTitle"), MessageBoxButtons.OK, MessageBoxIcon.Stop)
-                RaiseEvent galreniaUDBResponse("ValidateClientWithServerNotOK")
+                RaiseEvent galreniaUDPResponse("ValidateClientWithServerNotOK")
             End If
 
         Catch ex As Exception
