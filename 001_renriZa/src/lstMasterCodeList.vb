@@ -297,7 +297,7 @@ Public Class lstMasterCodeList
                     If searchTextStr.Length() <= 0 Then chkPoint = False
             End Select
             If chkPoint Then
-                Dim searchKey, sortKey, filterStr, defaultFilterStr, sqlstring, inner2CaseStatement, inner2FromTableName As String
+                Dim searchKey, sortKey, filterStr, defaultFilterStr, sqlstring, joinClauses, ledgerTable As String
                 ' Field 0 of dFieldList is the prefix-searched key; the sort key is field 1 cut at
                 ' the first ";", or field 2 for CodeListLocate. With "fldid,fldname;x", searchKey
                 ' is fldid and sortKey is fldname.
@@ -337,20 +337,20 @@ Public Class lstMasterCodeList
                         defaultFilterStr = ""
                     Case "CodeListLedger"
                         Dim dbaseAccessStr As String = talderexGV.talderexDatabaseName("mst", False, "")
-                        inner2FromTableName = String.Empty
-                        inner2CaseStatement = String.Empty
-                        inner2FromTableName = dTableName & " mst"
+                        ledgerTable = String.Empty
+                        joinClauses = String.Empty
+                        ledgerTable = dTableName & " mst"
                         ' The LEFT JOIN keeps ledger rows that have no balance row; their fldclbal
                         ' comes back NULL.
-                        inner2CaseStatement = "LEFT JOIN " & dTableName & "_balance bal ON mst." & dFieldList.Split(",")(0) & " = bal.fldid"
+                        joinClauses = "LEFT JOIN " & dTableName & "_balance bal ON mst." & dFieldList.Split(",")(0) & " = bal.fldid"
                         sqlstring = "SELECT mst." & dFieldList.Split(",")(0) & " fldid, mst." & dFieldList.Split(",")(1) & " fldname, "
                         sqlstring &= "bal.fldclbal fldclbal "
-                        sqlstring &= "FROM " & inner2FromTableName & " "
-                        sqlstring &= inner2CaseStatement
+                        sqlstring &= "FROM " & ledgerTable & " "
+                        sqlstring &= joinClauses
                     Case "CodeListProduct"
                         Dim dbaseAccessStr As String = talderexGV.talderexDatabaseName("prd", False, "")
-                        Dim unitCode As String = String.Empty
-                        inner2CaseStatement = String.Empty
+                        Dim drivingTable As String = String.Empty
+                        joinClauses = String.Empty
 
                         sqlstring = "SELECT "
                         ' The driving table follows idType, and its key is always aliased
@@ -358,85 +358,85 @@ Public Class lstMasterCodeList
                         ' these four, or FROM gets no table.
                         Select Case idType
                             Case "PID"
-                                unitCode = dbaseAccessStr & ".prd_05_product prd"
+                                drivingTable = dbaseAccessStr & ".prd_05_product prd"
                                 sqlstring &= "prd.fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON prd.fldproductid = unt.fldunitproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON prd.fldproductid = bal.fldid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON prd.fldproductid = unt.fldunitproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON prd.fldproductid = bal.fldid"
                             Case "UID"
-                                unitCode = dbaseAccessStr & ".prd_05_product_unit unt"
+                                drivingTable = dbaseAccessStr & ".prd_05_product_unit unt"
                                 sqlstring &= "unt.fldunitcode as fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON unt.fldunitproductid = prd.fldproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON unt.fldunitproductid = bal.fldid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON unt.fldunitproductid = prd.fldproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON unt.fldunitproductid = bal.fldid"
                             Case "PNO"
-                                unitCode = dbaseAccessStr & ".prd_05_product_partno pno"
+                                drivingTable = dbaseAccessStr & ".prd_05_product_partno pno"
                                 sqlstring &= "pno.fldpartnoid as fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON pno.fldpartnoproductid = prd.fldproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON pno.fldpartnoproductid = unt.fldunitproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON pno.fldpartnoproductid = bal.fldid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON pno.fldpartnoproductid = prd.fldproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON pno.fldpartnoproductid = unt.fldunitproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON pno.fldpartnoproductid = bal.fldid"
                             Case "BNO"
-                                unitCode = dbaseAccessStr & ".prd_05_product_barcode bno"
+                                drivingTable = dbaseAccessStr & ".prd_05_product_barcode bno"
                                 sqlstring &= "bno.fldbarcode as fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON bno.fldbcodeproductid = prd.fldproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON bno.fldbcodeproductid = unt.fldunitproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON bno.fldbcodeproductid = bal.fldid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON bno.fldbcodeproductid = prd.fldproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON bno.fldbcodeproductid = unt.fldunitproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_balance bal ON bno.fldbcodeproductid = bal.fldid"
                         End Select
                         sqlstring &= "prd.fldproductname, unt.fldunitproductunit, bal.fldclbal fldclbal, unt.fldunitcost, unt.fldunitprice "
-                        sqlstring &= "FROM " & unitCode & " "
-                        sqlstring &= inner2CaseStatement
+                        sqlstring &= "FROM " & drivingTable & " "
+                        sqlstring &= joinClauses
                         ' Filtering on the left-joined unit table keeps only rows joined to the
                         ' default unit, and also drops items with no unit row at all, since their
                         ' unt columns are NULL.
                         defaultFilterStr = "unt.fldunitdefault = 'Y'"
                     Case "CodeListProductStore"
                         Dim dbaseAccessStr As String = talderexGV.talderexDatabaseName("prd", False, "")
-                        Dim unitCode As String = String.Empty
-                        inner2CaseStatement = String.Empty
+                        Dim drivingTable As String = String.Empty
+                        joinClauses = String.Empty
 
                         sqlstring = "SELECT "
                         Select Case idType
                             Case "PID"
-                                unitCode = dbaseAccessStr & ".prd_05_product prd"
+                                drivingTable = dbaseAccessStr & ".prd_05_product prd"
                                 sqlstring &= "prd.fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON prd.fldproductid = unt.fldunitproductid "
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON prd.fldproductid = unt.fldunitproductid "
                                 ' Same as CodeListProduct except the balance comes from the
                                 ' per-store balance table, joined on fldprodid.
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON prd.fldproductid = bal.fldprodid"
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON prd.fldproductid = bal.fldprodid"
                             Case "UID"
-                                unitCode = dbaseAccessStr & ".prd_05_product_unit unt"
+                                drivingTable = dbaseAccessStr & ".prd_05_product_unit unt"
                                 sqlstring &= "unt.fldunitcode as fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON unt.fldunitproductid = prd.fldproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON unt.fldunitproductid = bal.fldprodid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON unt.fldunitproductid = prd.fldproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON unt.fldunitproductid = bal.fldprodid"
                             Case "PNO"
-                                unitCode = dbaseAccessStr & ".prd_05_product_partno pno"
+                                drivingTable = dbaseAccessStr & ".prd_05_product_partno pno"
                                 sqlstring &= "pno.fldpartnoid as fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON pno.fldpartnoproductid = prd.fldproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON pno.fldpartnoproductid = unt.fldunitproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON pno.fldpartnoproductid = bal.fldprodid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON pno.fldpartnoproductid = prd.fldproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON pno.fldpartnoproductid = unt.fldunitproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON pno.fldpartnoproductid = bal.fldprodid"
                             Case "BNO"
-                                unitCode = dbaseAccessStr & ".prd_05_product_barcode bno"
+                                drivingTable = dbaseAccessStr & ".prd_05_product_barcode bno"
                                 sqlstring &= "bno.fldbarcode as fldproductid, "
-                                inner2CaseStatement = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON bno.fldbcodeproductid = prd.fldproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON bno.fldbcodeproductid = unt.fldunitproductid "
-                                inner2CaseStatement &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON bno.fldbcodeproductid = bal.fldprodid"
+                                joinClauses = "LEFT JOIN " & dbaseAccessStr & ".prd_05_product prd ON bno.fldbcodeproductid = prd.fldproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_05_product_unit unt ON bno.fldbcodeproductid = unt.fldunitproductid "
+                                joinClauses &= "LEFT JOIN " & dbaseAccessStr & ".prd_08_stores_balance bal ON bno.fldbcodeproductid = bal.fldprodid"
                         End Select
                         sqlstring &= "prd.fldproductname, unt.fldunitproductunit, bal.fldclbal fldclbal, unt.fldunitcost, unt.fldunitprice "
-                        sqlstring &= "FROM " & unitCode & " "
-                        sqlstring &= inner2CaseStatement
+                        sqlstring &= "FROM " & drivingTable & " "
+                        sqlstring &= joinClauses
                         defaultFilterStr = "unt.fldunitdefault = 'Y'"
                     Case "CodeListLocate"
                         defaultFilterStr = ""
                         Dim dbaseAccessStr As String = talderexGV.talderexDatabaseName("mst", False, "")
-                        Dim unitCode As String = String.Empty
-                        inner2CaseStatement = String.Empty
+                        Dim drivingTable As String = String.Empty
+                        joinClauses = String.Empty
 
-                        unitCode = dTableName & " mst"
+                        drivingTable = dTableName & " mst"
                         ' When set by tscbLocate_SelectedIndexChanged, field 0 is the locate
                         ' field, so the master id is field 1; the join and the Enter key both use
                         ' index 1.
-                        inner2CaseStatement = "LEFT JOIN " & dTableName & "_balance bal ON mst." & dFieldList.Split(",")(1) & " = bal.fldid"
+                        joinClauses = "LEFT JOIN " & dTableName & "_balance bal ON mst." & dFieldList.Split(",")(1) & " = bal.fldid"
                         sqlstring = "SELECT " & dFieldList
-                        sqlstring &= " FROM " & unitCode & " "
-                        sqlstring &= inner2CaseStatement
+                        sqlstring &= " FROM " & drivingTable & " "
+                        sqlstring &= joinClauses
 
                 End Select
 
@@ -773,25 +773,25 @@ Public Class lstMasterCodeList
 
     Private Sub ToolStripButtonToggle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonToggle.Click
         Try
-            Dim maxType As String = String.Empty
+            Dim linkedType As String = String.Empty
             ' dTableName must be "database.table"; the table part, compared in lower case, picks
             ' the linked master to switch to.
             Select Case dTableName.Split(".")(1).ToLower
                 Case "mst_01_customer"
-                    maxType = "02"
+                    linkedType = "02"
                 Case "mst_02_supplier"
-                    maxType = "03"
+                    linkedType = "03"
                 Case "mst_03_employees"
-                    maxType = "04"
+                    linkedType = "04"
                 Case "mst_04_accounts"
-                    maxType = "06"
+                    linkedType = "06"
                 Case "mst_06_group"
-                    maxType = "01"
+                    linkedType = "01"
 
             End Select
             ' The old filter belongs to the previous table, so it is dropped before switching.
             whereStr = ""
-            dTableName = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", maxType, "", "TableMaster", "", "")
+            dTableName = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", linkedType, "", "TableMaster", "", "")
             ' The two digits after the prefix select the field list:
             ' "mst_01_customer".Substring(4, 2) is "01".
             dFieldList = talderexGV.talderexListObject(renriZaVariables.mlistDBupdate, "=", "Description", dTableName.Substring(4, 2), dTableName, "", "", "")
@@ -807,7 +807,7 @@ Public Class lstMasterCodeList
                 .Columns.Add(talderexGV.talderexGridColumnStyle(1, "text", dFieldList.ToString.Split(",")(0), "Id", 150, False))
                 .Columns.Add(talderexGV.talderexGridColumnStyle(2, "text", dFieldList.ToString.Split(",")(1), "Description", 350, False))
             End With
-            ToolStripButtonToggle.Text = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", maxType, "", "Description", "", "")
+            ToolStripButtonToggle.Text = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", linkedType, "", "Description", "", "")
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
         Finally

@@ -3,7 +3,7 @@ Imports MySql.Data.MySqlClient
 Partial Public Class optionlist
     Inherits System.Windows.Forms.UserControl
 
-    Private Function populateListd(ByVal dtype As String) As Object
+    Private Function populateList(ByVal dtype As String) As Object
         Try
             Dim dlistx As List(Of talderexRAFiles) = Nothing
             Dim dtx As DataTable = Nothing

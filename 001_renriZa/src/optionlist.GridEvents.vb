@@ -91,7 +91,7 @@ Partial Public Class optionlist
 
             If dgvCurrent.SelectedRows.Count > 0 AndAlso dgvCurrent.Columns.Contains("fldType") Then
                 ' The option list is rebuilt for the newly selected row's type.
-                populateListd(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
+                populateList(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
             End If
 
         Catch ex As Exception : renriZaVariables.talderexErrorHandler(ex)

@@ -107,7 +107,7 @@ Partial Public Class optionlist
 
                 ' The type comes from the first record only and is skipped when the list is empty.
                 If clist.Count > 0 Then
-                    populateListd(clist(0).fldType)
+                    populateList(clist(0).fldType)
                 End If
                 dgvCurrent.Focus()
 

@@ -7,7 +7,7 @@ Partial Public Class optionlist
         Try
 
             Dim value, dateRange As String
-            Dim minMonth, maxMonth As Integer
+            Dim periodMonth, periodYear As Integer
 
             ' Items are matched by their display text. Any other item, including one not listed
             ' here, falls to the month branch.
@@ -108,21 +108,21 @@ Partial Public Class optionlist
                 Case Else
 
                     ' SelectedIndex 5 gives month 1, and index 16 gives month 12.
-                    minMonth = cmbPeriod.SelectedIndex - 4
-                    maxMonth = Today.Year
+                    periodMonth = cmbPeriod.SelectedIndex - 4
+                    periodYear = Today.Year
                     ' A month later than the current one means last year's. For example, in March,
                     ' choosing October gives October of last year.
-                    If Today.Month < minMonth Then maxMonth = maxMonth - 1
+                    If Today.Month < periodMonth Then periodYear = periodYear - 1
 
                     If fromDate.CustomFormat = "dd/MM/yyyy HH:mm:ss" Then
 
-                        fromDate.Text = DateSerial(maxMonth, minMonth, 1).ToString("dd/MM/yyyy HH:mm:ss")
-                        toDate.Text = DateSerial(maxMonth, minMonth, DateTime.DaysInMonth(maxMonth, minMonth)).ToString("dd/MM/yyyy HH:mm:ss")
+                        fromDate.Text = DateSerial(periodYear, periodMonth, 1).ToString("dd/MM/yyyy HH:mm:ss")
+                        toDate.Text = DateSerial(periodYear, periodMonth, DateTime.DaysInMonth(periodYear, periodMonth)).ToString("dd/MM/yyyy HH:mm:ss")
 
                     Else
 
-                        fromDate.Text = DateSerial(maxMonth, minMonth, 1)
-                        toDate.Text = DateSerial(maxMonth, minMonth, DateTime.DaysInMonth(maxMonth, minMonth))
+                        fromDate.Text = DateSerial(periodYear, periodMonth, 1)
+                        toDate.Text = DateSerial(periodYear, periodMonth, DateTime.DaysInMonth(periodYear, periodMonth))
 
                     End If
 
@@ -144,7 +144,7 @@ Partial Public Class optionlist
     End Sub
     '===================================== End Combo =================================================================================================
 
-    Private Sub tscbSelect_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tscbRetain.SelectedIndexChanged
+    Private Sub tscbRetain_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tscbRetain.SelectedIndexChanged
 
     End Sub
 

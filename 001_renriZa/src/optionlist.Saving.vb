@@ -48,7 +48,7 @@ Partial Public Class optionlist
             ' Clicking an empty grid does nothing, since there is no row to read.
             If dgvCurrent.Rows.Count < 1 Then Exit Sub
 
-            populateListd(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
+            populateList(dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value)
 
         Catch ex As Exception
             talderexErrorHandler(ex)

@@ -229,8 +229,8 @@ Partial Public Class talderexMdiParent
             For Each t As TabPage In TabForms.TabPages
                 ' The home page is kept by its name, not by its position.
                 If t.Name <> "tabHome" Then
-                    Dim tPg As Form = DirectCast(t.Tag, Form)
-                    tPg.Dispose()
+                    Dim frm As Form = DirectCast(t.Tag, Form)
+                    frm.Dispose()
                     t.Dispose()
                 End If
             Next
@@ -294,7 +294,7 @@ Partial Public Class talderexMdiParent
         End Try
     End Sub
 
-    Private Sub LinkLabel1_Click(sender As System.Object, e As System.EventArgs) Handles lnklblralviriaerp.Click
+    Private Sub lnklblralviriaerp_Click(sender As System.Object, e As System.EventArgs) Handles lnklblralviriaerp.Click
         Try
             Dim m_sWebsite As String = "http://www.vendor-site.example/" 'strWebSite
             System.Diagnostics.Process.Start(m_sWebsite)

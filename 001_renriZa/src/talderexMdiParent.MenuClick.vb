@@ -71,11 +71,11 @@ Partial Public Class talderexMdiParent
                 Case "6501"
                     '--------------------------------------------------------------------------- Invoice Posting
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
                     ' InputBox returns an empty string on Cancel, so only the word confirm in
                     ' any letter case goes on. Exit Select still runs the reset after the
                     ' Select.
-                    If titled.ToLower <> "confirm" Then Exit Select
+                    If confirmText.ToLower <> "confirm" Then Exit Select
                     ' The class is created through its parameterless constructor and the
                     ' method is invoked with no arguments. Its return value must convert to
                     ' Boolean.
@@ -103,16 +103,16 @@ Partial Public Class talderexMdiParent
                 Case "9605"
                     '-------------------------------------------------------------- talderexTerminal Options
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
-                    If titled.ToLower <> "confirm" Then Exit Select
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    If confirmText.ToLower <> "confirm" Then Exit Select
                     Dim talderexClass = talderexGV("6516", "galreniaToolsMethods")
                     Dim vdrCls = Activator.CreateInstance(talderexClass)
                     Dim retVal As Boolean = talderexClass.GetMethod("talderexTerminalDefaults").Invoke(vdrCls, New Object() {})
                 Case "9606"
                     '-------------------------------------------------------------- talderexTerminal Options
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
-                    If titled.ToLower <> "confirm" Then Exit Select
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    If confirmText.ToLower <> "confirm" Then Exit Select
                     Dim talderexClass = talderexGV("6516", "galreniaToolsMethods")
                     Dim vdrCls = Activator.CreateInstance(talderexClass)
                     Dim retVal As Boolean = talderexClass.GetMethod("talderexClientDefaults").Invoke(vdrCls, New Object() {})
@@ -169,8 +169,8 @@ Partial Public Class talderexMdiParent
                 Case "0032"
                     '--------------------------------------------------------------------------- BackUp
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
-                    If titled.ToLower <> "confirm" Then Exit Select
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    If confirmText.ToLower <> "confirm" Then Exit Select
                     Dim talderexMessage As New talderexMessage("BackUp", mdiFrmCall(0))
                     Select Case talderexMessage.ShowDialog(Me)
                         Case Windows.Forms.DialogResult.Yes
@@ -192,8 +192,8 @@ Partial Public Class talderexMdiParent
                 Case "0033"
                     '--------------------------------------------------------------------------- 
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
-                    If titled.ToLower <> "confirm" Then Exit Select
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    If confirmText.ToLower <> "confirm" Then Exit Select
                     Dim fdBrowser As New FolderBrowserDialog()
                     fdBrowser.Description = "Select Restore Folder."
                     ' Cancel in the folder dialog ends the restore before the worker is
@@ -214,23 +214,23 @@ Partial Public Class talderexMdiParent
                 Case "0038"
                     '--------------------------------------------------------------------------- Default
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
-                    If titled.ToLower <> "confirm" Then Exit Select
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    If confirmText.ToLower <> "confirm" Then Exit Select
                     Dim talderexClass = talderexGV("6516", "galreniaToolsMethods")
                     Dim vdrClass = Activator.CreateInstance(talderexClass)
                     Dim retValue As Boolean = talderexClass.GetMethod("talderexDefaultSet").Invoke(vdrClass, New Object() {})
                 Case "0039"
                     '--------------------------------------------------------------------------- RestoreDefault
                     mdiFrmCall(0) = talderexFormName
-                    Dim titled As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
-                    If titled.ToLower <> "confirm" Then Exit Select
-                    Dim filed As String = String.Empty
-                    filed = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "")
-                    filed = IO.Path.Combine(filed, "scrypt.txt")
+                    Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
+                    If confirmText.ToLower <> "confirm" Then Exit Select
+                    Dim scriptFile As String = String.Empty
+                    scriptFile = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "")
+                    scriptFile = IO.Path.Combine(scriptFile, "scrypt.txt")
                     ' When the script file is missing, the click does nothing and shows no
                     ' message.
-                    If (My.Computer.FileSystem.FileExists(filed) <> True) Then Exit Select
-                    Dim data As String = System.IO.File.ReadAllText(filed)
+                    If (My.Computer.FileSystem.FileExists(scriptFile) <> True) Then Exit Select
+                    Dim data As String = System.IO.File.ReadAllText(scriptFile)
                     ' The first ";"-separated token picks the branch. Both sides are lowered,
                     ' so the match ignores case.
                     Dim res() As String = data.Split(";")
@@ -306,13 +306,13 @@ Partial Public Class talderexMdiParent
                     Application.Exit()
                 Case Else
                     mdiFrmCall(0) = talderexFormName
-                    tabCation = menuSpec.fldId
+                    tabCaption = menuSpec.fldId
                     ' The five trailing spaces are part of the caption. The same string goes
                     ' to talderexTabedFormDisplay and becomes the form Text, so the two always
                     ' match.
-                    tabCation &= Space(5)
+                    tabCaption &= Space(5)
                     '--------------------------------------------------------------------------- Option
-                    If talderexTabedFormDisplay(tabCation) Then
+                    If talderexTabedFormDisplay(tabCaption) Then
                         Dim talderexProjectVersion As String = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", talderexFormName, "", "ProjectVersion", "", "")
                         Dim talderexProjectNamespcFrm As String = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", talderexFormName, "", "FormName", "", "")
                         Dim galreniaScreenChange As String = talderexGV.talderexListObject(mlistCustom, "=", "Value", talderexFormName, "ScreenResolution", "", "", "")
@@ -343,7 +343,7 @@ Partial Public Class talderexMdiParent
                         ' Constructor arguments in this order, so the loaded form needs a
                         ' public constructor taking exactly these three values, or
                         ' CreateInstance throws.
-                        Dim newInstance() As Object = {mdiFrmCall, userSpec, menuSpec}
+                        Dim constructorArgs() As Object = {mdiFrmCall, userSpec, menuSpec}
                         Dim created As System.Reflection.Assembly
                         ' The assembly path is built as folder plus "\" plus file name, so the
                         ' folder setting must not end in a backslash.
@@ -351,13 +351,13 @@ Partial Public Class talderexMdiParent
                         ' The type name is matched case-sensitively (ignoreCase False). If no
                         ' such type exists, Nothing comes back and the With block below throws
                         ' into the Catch.
-                        talderexForm = created.CreateInstance(talderexNameSpace, False, BindingFlags.CreateInstance, Nothing, newInstance, Nothing, Nothing)
+                        talderexForm = created.CreateInstance(talderexNameSpace, False, BindingFlags.CreateInstance, Nothing, constructorArgs, Nothing, Nothing)
                         created = Nothing
                         With talderexForm
                             ' Each module form is shown as a borderless, maximized MDI child
                             ' that cannot be resized from its own buttons.
                             .MdiParent = Me
-                            .Text = tabCation
+                            .Text = tabCaption
                             .AccessibleDescription = ""
                             .AccessibleDefaultActionDescription = "True"
                             .WindowState = FormWindowState.Maximized

@@ -23,7 +23,7 @@ Partial Public Class talderexMdiParent
 
             'Sets the favourite menu
             Dim tnumCtr As Integer = 0
-            Dim tRow As Integer = 0
+            Dim favColumn As Integer = 0
             Dim yOffset As Integer = 5
 
             'add favourite button
@@ -45,7 +45,7 @@ Partial Public Class talderexMdiParent
 
             'Sets the recent menu
             Dim xnumCtr As Integer = 0
-            Dim xRow As Integer = 0
+            Dim recentColumn As Integer = 0
             Dim xyOffset As Integer = 5
 
             'add recent button
@@ -87,7 +87,7 @@ Partial Public Class talderexMdiParent
                                     .BorderStyle = BorderStyle.FixedSingle
                                     .BackColor = Color.Transparent
                                     .Size = New Size(100, 50)
-                                    .Location = New Point(tRow * 110 + 10, yOffset + 35)
+                                    .Location = New Point(favColumn * 110 + 10, yOffset + 35)
                                     .ContextMenuStrip = cmMenuLink
                                     AddHandler .Click, AddressOf menuItem_Click
                                     AddHandler .MouseDown, AddressOf menuItem_MouseDown
@@ -95,12 +95,12 @@ Partial Public Class talderexMdiParent
                                 pnlFavourite.Controls.Add(favLabel)
 
                                 tnumCtr = tnumCtr + 1
-                                tRow = tRow + 1
-                                ' tRow runs from 0 to 6, so each row holds seven 100-wide labels
+                                favColumn = favColumn + 1
+                                ' favColumn runs from 0 to 6, so each row holds seven 100-wide labels
                                 ' spaced 110 apart; the seventh sits at x=670. Each new row moves
                                 ' down 60.
-                                If tRow > 6 Then
-                                    tRow = 0
+                                If favColumn > 6 Then
+                                    favColumn = 0
                                     yOffset = yOffset + 60
                                 End If
                             End If
@@ -130,7 +130,7 @@ Partial Public Class talderexMdiParent
                                     .BackColor = Color.Transparent
                                     .ForeColor = Color.Blue
                                     .Size = New Size(200, 15)
-                                    .Location = New Point(xRow * 210 + 10, xyOffset + 30)
+                                    .Location = New Point(recentColumn * 210 + 10, xyOffset + 30)
                                     .ContextMenuStrip = cmMenuLink
                                     AddHandler .Click, AddressOf menuItem_Click
                                     AddHandler .MouseDown, AddressOf menuItem_MouseDown
@@ -138,9 +138,9 @@ Partial Public Class talderexMdiParent
                                 pnlRecent.Controls.Add(recentLabel)
 
                                 xnumCtr = xnumCtr + 1
-                                xRow = xRow + 1
-                                If xRow > 3 Then
-                                    xRow = 0
+                                recentColumn = recentColumn + 1
+                                If recentColumn > 3 Then
+                                    recentColumn = 0
                                     xyOffset = xyOffset + 25
                                 End If
                             End If
@@ -274,18 +274,18 @@ Partial Public Class talderexMdiParent
         Try
             'Sets the group menu
             If menuItem.fldValue.Split(","c).Count > 3 Then
-                Dim pnlSubFix As String = menuItem.fldValue.Split(","c)(3)
-                If pnlSubFix.Length > 0 Then
-                    If Me.Controls.Find("pnl" & pnlSubFix, True).Count > 0 Then
-                        Dim dispPanel As Panel = CType(Me.Controls.Find("pnl" & pnlSubFix, True)(0), Panel)
+                Dim pnlSuffix As String = menuItem.fldValue.Split(","c)(3)
+                If pnlSuffix.Length > 0 Then
+                    If Me.Controls.Find("pnl" & pnlSuffix, True).Count > 0 Then
+                        Dim dispPanel As Panel = CType(Me.Controls.Find("pnl" & pnlSuffix, True)(0), Panel)
 
                         If dispPanel.Controls.Count = 0 Then
                             Dim groupButton As New Button
                             With groupButton
                                 ' Underscores become spaces in the header, so "Sales_Reports"
                                 ' shows as "Sales Reports".
-                                .Text = pnlSubFix.Replace("_", " ")
-                                .Name = "btn" & pnlSubFix
+                                .Text = pnlSuffix.Replace("_", " ")
+                                .Name = "btn" & pnlSuffix
                             End With
                             setButtonStyle(groupButton, False)
                             dispPanel.Controls.Add(groupButton)

@@ -92,7 +92,7 @@ Partial Public Class talderexMdiParent
     Private menulist As List(Of talderexRAFiles)
     Private menuSpec As talderexRAFiles
     Private editList As List(Of talderexRAFiles)
-    Private tabCation As String
+    Private tabCaption As String
     Private crViewer As CrystalDecisions.Windows.Forms.CrystalReportViewer
     Private myReport As ReportDocument
 

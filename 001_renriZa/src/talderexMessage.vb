@@ -653,7 +653,7 @@ Public Class talderexMessage
     Private Sub prnCBox_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
             If CType(sender, CheckBox).Checked Then
-                Dim prnFirstUnchecked As Boolean = False
+                Dim prnStyleFound As Boolean = False
                 Dim prnRButton As RadioButton = Me.pnlComponents.Controls.OfType(Of RadioButton).FirstOrDefault(Function(rdoButton) rdoButton.Checked = True)
 
                 ' The fixed keys ReportGroup and then ChequeGroup are used here, not
@@ -670,7 +670,7 @@ Public Class talderexMessage
                     ' dialog was built.
                     If prnRButton.Tag.ToString = styleFile.fldValue Then
                         styleString(2) = "1"
-                        prnFirstUnchecked = True
+                        prnStyleFound = True
                     Else
                         styleString(2) = "0"
                     End If
@@ -690,7 +690,7 @@ Public Class talderexMessage
 
                 ' The ChequeGroup list is only rewritten when the chosen value was not found in
                 ' ReportGroup.
-                If Not prnFirstUnchecked Then
+                If Not prnStyleFound Then
                     tableName = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", m_parString(1), "", "ChequeGroup", "", "")
                     styleList = talderexGV.talderexListObject(dlistClient, "=", "List", tableName, "", "", "", "1")
                     styleCount = talderexGV.talderexListObject(dlistClient, "-", "List", tableName, "", "", "", "1")
@@ -700,7 +700,7 @@ Public Class talderexMessage
 
                         If prnRButton.Tag.ToString = styleFile.fldValue Then
                             styleString(2) = "1"
-                            prnFirstUnchecked = True
+                            prnStyleFound = True
                         Else
                             styleString(2) = "0"
                         End If
