@@ -212,7 +212,7 @@ Public Class renriZaVariables
             .Name = name
             .DataPropertyName = name
             .HeaderText = header
-            .Width = CInt(width)
+            .Width = width
             .ReadOnly = readOnlyOf
             .Tag = index
             Select Case type.ToLower

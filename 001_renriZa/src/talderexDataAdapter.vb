@@ -85,7 +85,7 @@ Public Class talderexDataAdapter
 
                 Dim fieldname() As String
 
-                fieldname = talderexGV.talderexListObject(renriZaVariables.mlistDBupdate, "=", "Value", tblName.ToString.Split("_"c)(1), tblName, "", "", "").ToString.Split(","c)
+                fieldname = talderexGV.talderexListObject(renriZaVariables.mlistDBupdate, "=", "Value", tblName.Split("_"c)(1), tblName, "", "", "").ToString.Split(","c)
                 Dim counternumber As String = talderexGV.talderexListObject(renriZaVariables.mlistInitialize, "=", "Value", "talderexPath", "CounterNo", "", "", "").Trim
                 currentCounter = String.Empty
                 If masteridString.Length >= 4 Then
@@ -165,7 +165,7 @@ Public Class talderexDataAdapter
 
             Try
                 databaseName = talderexGV.talderexDatabaseName(tblName.Split("_"c)(0), False, "")
-                fieldList = talderexGV.talderexListObject(renriZaVariables.dlistDBupdate, "=", "List", tblName.ToString.Split("_"c)(1), tblName, "", "", "")
+                fieldList = talderexGV.talderexListObject(renriZaVariables.dlistDBupdate, "=", "List", tblName.Split("_"c)(1), tblName, "", "", "")
 
                 With returnDA
                     'INSERT

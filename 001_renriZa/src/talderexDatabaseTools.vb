@@ -167,9 +167,9 @@ Public Class talderexDatabaseTools
                 End Select
                 returnTable = If(whereValue Is Nothing, whereValue, MySqlHelper.EscapeString(whereValue))
                 If whereStr.Length > 0 Then
-                    whereValue = whereStr & " and " & fieldStr.ToString.Split(",")(0) & " = '" & returnTable & "'"
+                    whereValue = whereStr & " and " & fieldStr.Split(",")(0) & " = '" & returnTable & "'"
                 Else
-                    whereValue = fieldStr.ToString.Split(",")(0) & " = '" & returnTable & "'"
+                    whereValue = fieldStr.Split(",")(0) & " = '" & returnTable & "'"
                 End If
                 Dim objScalarTable As New DataTable
                 Dim queryString As String = String.Empty
@@ -177,8 +177,7 @@ Public Class talderexDatabaseTools
                 Dim spgrp As String = String.Empty
 
                 '  '' check if the table is the master file 
-                Dim chrtype As String = tblType
-                Select Case chrtype
+                Select Case tblType
                     Case "05"
                         Select Case listType
                             Case "CodeList"
@@ -449,7 +448,7 @@ Public Class talderexDatabaseTools
                                 End If
                             End If
                         Else
-                            objectValue = talderexScalarDataValue(fieldStr.ToString.Split(",")(1), tableValue, whereValue, False)
+                            objectValue = talderexScalarDataValue(fieldStr.Split(",")(1), tableValue, whereValue, False)
                         End If
                 End Select
                 returnTable = "None"
@@ -566,7 +565,7 @@ Public Class talderexDatabaseTools
                     Case "New".ToLower
                         If autoIdValue = 0 Then
                             autoIdValue = talderexScalarDataValue("SUBSTRING(fldvalue, " & indexOf & ")", talderexGV.talderexListObject(dlistInfoplus, "=", "Value", "0019", "", "TableAutoNumber", "", "") _
-                                                          , "fldid = '" & MySqlHelper.EscapeString(trnType) & "' AND fldtype = '" & MySqlHelper.EscapeString(CStr(galreniaDictionary("counterNo"))) & "'", False)
+                                                          , "fldid = '" & MySqlHelper.EscapeString(trnType) & "' AND fldtype = '" & MySqlHelper.EscapeString(galreniaDictionary("counterNo")) & "'", False)
                         End If
                         autoIdValue += 1
                         autoNumber = autoIdValue.ToString(idFormat)
@@ -791,7 +790,6 @@ Public Class talderexDatabaseTools
         Get
             Dim objCommand As New MySqlCommand
             Dim NDatatable As New DataTable
-            Dim returnTable As DataTable
             Dim queryString As String = String.Empty
             ''!-open database connection
             Dim objConnection As MySqlConnection = talderexGV.talderexDbsConnection(RemoteCnn)
@@ -869,14 +867,12 @@ Public Class talderexDatabaseTools
                 ''!-close connection to database. 
                 objConnection.Close()
                 objConnection.Dispose()
-                returnTable = NDatatable
             Catch ex As Exception
                 talderexErrorHandler(ex)
-                returnTable = NDatatable
             Finally
                 objConnection.Dispose()
             End Try
-            Return returnTable
+            Return NDatatable
             ''!-end get procedure. 
         End Get
     End Property
@@ -884,7 +880,6 @@ Public Class talderexDatabaseTools
     ReadOnly Property GetListTableJoin(ByVal queryStr As String, Optional ByVal incrSeed As Integer = 1) As DataTable
         Get
             Dim lTable As New DataTable
-            Dim returnTable As DataTable
             Try
                 Dim objCommand As New MySqlCommand
                 Using objConnection As MySqlConnection = talderexGV.talderexDbsConnection(False)
@@ -922,12 +917,10 @@ Public Class talderexDatabaseTools
                     objConnection.Close()
                     objConnection.Dispose()
                 End Using
-                returnTable = lTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
-                returnTable = lTable
             End Try
-            Return returnTable
+            Return lTable
         End Get
     End Property
 
@@ -936,7 +929,6 @@ Public Class talderexDatabaseTools
             Dim lTable As New DataTable
             Dim listSO As New DataColumn
             listSO.DataType = System.Type.GetType("System.Int32")
-            Dim returnTable As DataTable
             With listSO
                 .ColumnName = "listSno"
                 .AutoIncrement = True
@@ -959,19 +951,16 @@ Public Class talderexDatabaseTools
                     objConnection.Close()
                     objConnection.Dispose()
                 End Using
-                returnTable = lTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
-                returnTable = lTable
             End Try
-            Return returnTable
+            Return lTable
         End Get
     End Property
 
     ReadOnly Property GetListTableAutono(ByVal queryStr As String, Optional ByVal incrSeed As Integer = 1) As DataTable
         Get
             Dim lTable As New DataTable
-            Dim returnTable As DataTable
             Try
                 Dim objCommand As New MySqlCommand
                 Dim objReader As MySqlDataReader
@@ -987,19 +976,16 @@ Public Class talderexDatabaseTools
                     objConnection.Close()
                     objConnection.Dispose()
                 End Using
-                returnTable = lTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
-                returnTable = lTable
             End Try
-            Return returnTable
+            Return lTable
         End Get
     End Property
 
     ReadOnly Property GetPageDataList(ByVal lTable As DataTable, ByVal startValOf As Integer, ByVal endValOf As Integer) As DataTable
         Get
             Dim resultTable As DataTable = lTable.Clone
-            Dim returnTable As DataTable
             Try
                 Dim selectString As String = String.Empty
                 selectString = "listSno >= '" & startValOf & "' and listSno <= '" & endValOf & "'"
@@ -1008,19 +994,16 @@ Public Class talderexDatabaseTools
                 End If
 
                 ''!-result came back as an array of rows 
-                returnTable = resultTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
-                returnTable = resultTable
             End Try
-            Return returnTable
+            Return resultTable
         End Get
     End Property
 
     ReadOnly Property GetPageData(ByVal lTable As DataTable, ByVal page As String, Optional ByVal limitVal As Integer = 0, Optional ByVal lowerVal As Integer = 0, Optional ByVal topVal As Integer = 0) As DataTable
         Get
             Dim resultTable As DataTable = lTable.Clone
-            Dim returnTable As DataTable
             Try
                 Dim selectString As String = String.Empty
                 Select Case page.ToLower
@@ -1049,12 +1032,10 @@ Public Class talderexDatabaseTools
                 End If
 
                 ''!-result came back as an array of rows 
-                returnTable = resultTable
             Catch ex As Exception
                 talderexErrorHandler(ex)
-                returnTable = resultTable
             End Try
-            Return returnTable
+            Return resultTable
         End Get
     End Property
     '!-Error handling procedures. ============================================================================
@@ -1104,7 +1085,7 @@ Public Class talderexDatabaseTools
                         End If
                     Case "empty"
                         If TypeOf (validateObject) Is TextBox Then
-                            If validateObject.Text.ToString.Length = 0 Then
+                            If validateObject.Text.Length = 0 Then
                                 ''!-error, no entry has been made or if entery exists
                                 ''!-for key, there is a substitution for the required field. 
                                 returnValue = False
@@ -1187,11 +1168,9 @@ Public Class talderexDatabaseTools
     End Property
 
     Public Function transactionNo(ByVal valStr As String, ByVal fldStr As String, ByVal keyStr As String, ByVal trntypeOf As String) As String
-        Dim transNo As String = Nothing
         Try
             Dim tableValue As String = talderexGV.talderexListObject(dlistInfoplus, "=", "Value", trntypeOf, "", "TableMaster", "", "")
-            transNo = talderexScalarDataValue(keyStr, tableValue, fldStr & " = '" & If(valStr Is Nothing, valStr, MySqlHelper.EscapeString(valStr)) & "'", False)
-            Return transNo
+            Return talderexScalarDataValue(keyStr, tableValue, fldStr & " = '" & If(valStr Is Nothing, valStr, MySqlHelper.EscapeString(valStr)) & "'", False)
         Catch ex As Exception
             talderexErrorHandler(ex)
         End Try
