@@ -301,12 +301,12 @@ Public Class lstMasterCodeList
                 ' Field 0 of dFieldList is the prefix-searched key; the sort key is field 1 cut at
                 ' the first ";", or field 2 for CodeListLocate. With "fldid,fldname;x", searchKey
                 ' is fldid and sortKey is fldname.
-                searchKey = dFieldList.ToString.Split(",")(0)
+                searchKey = dFieldList.Split(",")(0)
 
                 If listType = "CodeListLocate" Then
-                    sortKey = dFieldList.ToString.Split(",")(2)
+                    sortKey = dFieldList.Split(",")(2)
                 Else
-                    sortKey = dFieldList.ToString.Split(",")(1).Split(";")(0)
+                    sortKey = dFieldList.Split(",")(1).Split(";")(0)
                 End If
 
                 lWheresearchTextStr = String.Empty
@@ -337,8 +337,6 @@ Public Class lstMasterCodeList
                         defaultFilterStr = ""
                     Case "CodeListLedger"
                         Dim dbaseAccessStr As String = talderexGV.talderexDatabaseName("mst", False, "")
-                        ledgerTable = String.Empty
-                        joinClauses = String.Empty
                         ledgerTable = dTableName & " mst"
                         ' The LEFT JOIN keeps ledger rows that have no balance row; their fldclbal
                         ' comes back NULL.
@@ -426,10 +424,7 @@ Public Class lstMasterCodeList
                     Case "CodeListLocate"
                         defaultFilterStr = ""
                         Dim dbaseAccessStr As String = talderexGV.talderexDatabaseName("mst", False, "")
-                        Dim drivingTable As String = String.Empty
-                        joinClauses = String.Empty
-
-                        drivingTable = dTableName & " mst"
+                        Dim drivingTable As String = dTableName & " mst"
                         ' When set by tscbLocate_SelectedIndexChanged, field 0 is the locate
                         ' field, so the master id is field 1; the join and the Enter key both use
                         ' index 1.
@@ -440,7 +435,6 @@ Public Class lstMasterCodeList
 
                 End Select
 
-                filterStr = String.Empty
                 filterStr = sqlstring
                 If lWheresearchTextStr.Length() > 0 Then filterStr = filterStr & " WHERE " & lWheresearchTextStr
                 If defaultFilterStr.Length() > 0 Then
@@ -661,8 +655,7 @@ Public Class lstMasterCodeList
                             Next
 
 
-                            Dim stockTable As DataTable = Nothing
-                            stockTable = talderexDbsTool.talderexReaderDataTable("fldstorid as store, fldclbal as qty", "prd_08_stores_balance", "fldprodid = '" & codKey & "'", "fldstorid", "", "", 0, False, False)
+                            Dim stockTable As DataTable = talderexDbsTool.talderexReaderDataTable("fldstorid as store, fldclbal as qty", "prd_08_stores_balance", "fldprodid = '" & codKey & "'", "fldstorid", "", "", 0, False, False)
                             Dim totalStock, totalPending, totalBalance As Decimal
                             ' Mono binds the rows again when the grid's window is made, dropping values set before.
                             If Not stockGrid.IsHandleCreated Then stockGrid.Handle.ToInt64()
@@ -691,9 +684,9 @@ Public Class lstMasterCodeList
                                 ' The store column headers show the product's id and name.
                                 .Columns("fldstoreid").HeaderText = codeListGrid.Rows(e.RowIndex).Cells("fldproductid").Value
                                 .Columns("fldstorename").HeaderText = codeListGrid.Rows(e.RowIndex).Cells("fldproductname").Value
-                                .Columns("storeStock").HeaderText = "Stock" & vbNewLine & CStr(Val(totalStock).ToString("F"))
-                                .Columns("storePending").HeaderText = "Pending" & vbNewLine & CStr(Val(totalPending).ToString("F"))
-                                .Columns("storeBal").HeaderText = "Balance" & vbNewLine & CStr(Val(totalBalance).ToString("F"))
+                                .Columns("storeStock").HeaderText = "Stock" & vbNewLine & Val(totalStock).ToString("F")
+                                .Columns("storePending").HeaderText = "Pending" & vbNewLine & Val(totalPending).ToString("F")
+                                .Columns("storeBal").HeaderText = "Balance" & vbNewLine & Val(totalBalance).ToString("F")
 
                                 .Location = New Point(0, 50)
                                 .Size = New Point(Me.Width, Me.Height - 80)
@@ -804,8 +797,8 @@ Public Class lstMasterCodeList
                 .Columns.Clear()
                 ' After a toggle the grid has only Id and Description columns, named after fields
                 ' 0 and 1.
-                .Columns.Add(talderexGV.talderexGridColumnStyle(1, "text", dFieldList.ToString.Split(",")(0), "Id", 150, False))
-                .Columns.Add(talderexGV.talderexGridColumnStyle(2, "text", dFieldList.ToString.Split(",")(1), "Description", 350, False))
+                .Columns.Add(talderexGV.talderexGridColumnStyle(1, "text", dFieldList.Split(",")(0), "Id", 150, False))
+                .Columns.Add(talderexGV.talderexGridColumnStyle(2, "text", dFieldList.Split(",")(1), "Description", 350, False))
             End With
             ToolStripButtonToggle.Text = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", linkedType, "", "Description", "", "")
         Catch ex As Exception

@@ -107,7 +107,7 @@ Partial Public Class optionlist
                         If Not dbtbl Is Nothing Then
                             If dbtbl.Rows.Count > 0 Then
                                 ' The listsno column is hidden only when the table has rows.
-                                dgvCurrent.Columns("listSno").Visible = 0
+                                dgvCurrent.Columns("listSno").Visible = False
                             End If
                         End If
                     Case Else

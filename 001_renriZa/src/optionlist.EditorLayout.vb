@@ -19,7 +19,6 @@ Partial Public Class optionlist
                     ' in-memory list dlistx.
                     Select Case groupString.Split("-")(0)
                         Case ("0010")
-                            Dim dt As New DataTable
                             Dim qry As String = talderexGV.talderexDatabaseName("talderex", False, "") & "." & talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", groupString.Split("-")(0), "Company", "TableCompany", "", "")
                             dtx = talderexDbsTool.GetListTable("SELECT * FROM " & qry, 1, False)
                         Case ("0011")

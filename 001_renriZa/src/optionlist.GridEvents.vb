@@ -17,7 +17,7 @@ Partial Public Class optionlist
                     ' The fldType of the selected row picks the editor. With no selected row this
                     ' throws and the error handler takes it.
                     Dim val = dgvCurrent(dgvCurrent.Columns("fldType").Index, dgvCurrent.SelectedRows(0).Index).Value.ToString.ToLower
-                    Select Case val.ToLower
+                    Select Case val
                         Case "Options".ToLower
                             dgvOptions.Focus()
                         Case "Boolean".ToLower

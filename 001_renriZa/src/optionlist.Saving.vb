@@ -239,8 +239,7 @@ Partial Public Class optionlist
                     Dim currGroup As String = dgvCurrent(dgvCurrent.Columns("fldGroup").Index, dgvCurrent.SelectedRows(0).Index).Value
                     ' Only the text before ">" is kept, trimmed, e.g. "Summary > Detail" gives
                     ' "Summary".
-                    Dim newOptionf As String = dgvCurrent(dgvCurrent.Columns("fldValue").Index, dgvCurrent.SelectedRows(0).Index).Value.Split(">")(0).ToString.TrimEnd(" ")
-                    Dim periodstart As String = Today & " TO " & Today
+                    Dim newOptionf As String = dgvCurrent(dgvCurrent.Columns("fldValue").Index, dgvCurrent.SelectedRows(0).Index).Value.Split(">")(0).TrimEnd(" ")
 
                     Dim slistDefault As List(Of talderexRAFiles) = talderexGV.talderexListObject(mlist, "=", "List", currGroup, "", "", "", "")
                     'Current option to be included

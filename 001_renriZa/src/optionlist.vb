@@ -70,10 +70,8 @@ Partial Public Class optionlist
                 Result = False
             End If
 
-            Result = Result
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
-            Result = Result
         Finally
 
         End Try
@@ -108,7 +106,6 @@ Partial Public Class optionlist
                 Result = False
             End If
 
-            Result = Result
         Catch ex As Exception
             renriZaVariables.talderexErrorHandler(ex)
             Result = False
@@ -222,7 +219,7 @@ Partial Public Class optionlist
                 If .SelectedIndex < .Items.Count - 1 Then
                     .SelectedIndex += 1
                 Else
-                    .SelectedIndex = CInt(0)
+                    .SelectedIndex = 0
                 End If
             End With
 

@@ -1149,8 +1149,6 @@ Public Class talderexMessage
 
     Private Sub cashRButton_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Try
-            Dim rdoButton As RadioButton = CType(sender, RadioButton)
-
             Select Case e.KeyCode
                 Case Keys.Enter
                     btnYes.PerformClick()
@@ -1166,8 +1164,6 @@ Public Class talderexMessage
 
     Private Sub postRButton_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         Try
-            Dim rdoButton As RadioButton = CType(sender, RadioButton)
-
             Select Case e.KeyCode
                 Case Keys.Enter
                     btnYes.PerformClick()

@@ -100,7 +100,7 @@ Public Class talderexReSize
 
                     With CtlArray.Item(i)
                         .autosize = False
-                        .dock = 0  'set dock to none to facilitate size change
+                        .dock = DockStyle.None  'set dock to none to facilitate size change
                         .width *= Xratio
                         .left *= Xratio
                         .height *= Yratio
