@@ -139,7 +139,7 @@ Partial Public Class talderexMdiParent
             tsbPg.Value = e.ProgressPercentage
             ' For example, 45 shows as "45%". The value must lie within the progress bar's Minimum
             ' and Maximum, or setting it throws.
-            pgText.Text = CStr(e.ProgressPercentage & "%")
+            pgText.Text = e.ProgressPercentage & "%"
             tsbStatus.Text = renriZaVariables.galreniaDictionary("statusString")
 
         Catch ex As Exception

@@ -55,19 +55,19 @@ Partial Public Class talderexMdiParent
                     ' control cleared before talderexCustomOptions fills it.
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("custom", talderexFormName, "", 2, Nothing, "")
+                    talderexGV.talderexCustomOptions("custom", talderexFormName, "", 2, Nothing, "")
                 Case "0011"
                     '--------------------------------------------------------------------------- Company Option (Default)
                     mdiFrmCall(0) = talderexFormName
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("custom", talderexFormName, galreniaDictionary("companyId"), 1, Nothing, "")
+                    talderexGV.talderexCustomOptions("custom", talderexFormName, galreniaDictionary("companyId"), 1, Nothing, "")
                 Case "0012", "0013", "0014", "0015", "0016", "0017", "0034", "0040", "0041", "3600", "6800", "7000", "7100", "J600"
                     '--------------------------------------------------------------------------- (Default) Account, User, Entity Table
                     mdiFrmCall(0) = talderexFormName
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("custom", talderexFormName, galreniaDictionary("companyId"), 0, Nothing, "")
+                    talderexGV.talderexCustomOptions("custom", talderexFormName, galreniaDictionary("companyId"), 0, Nothing, "")
                 Case "6501"
                     '--------------------------------------------------------------------------- Invoice Posting
                     mdiFrmCall(0) = talderexFormName
@@ -87,19 +87,19 @@ Partial Public Class talderexMdiParent
                     mdiFrmCall(0) = talderexFormName
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("initialize", "talderexPath", "", 0, Nothing, "")
+                    talderexGV.talderexCustomOptions("initialize", "talderexPath", "", 0, Nothing, "")
                 Case "9603"
                     '-------------------------------------------------------------- talderexTerminal Options
                     mdiFrmCall(0) = talderexFormName
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("initialize", "talderexDbsHost", "", 0, Nothing, "")
+                    talderexGV.talderexCustomOptions("initialize", "talderexDbsHost", "", 0, Nothing, "")
                 Case "9604"
                     '-------------------------------------------------------------- talderexTerminal Options
                     mdiFrmCall(0) = talderexFormName
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("initialize", "appServer", "", 0, Nothing, "")
+                    talderexGV.talderexCustomOptions("initialize", "appServer", "", 0, Nothing, "")
                 Case "9605"
                     '-------------------------------------------------------------- talderexTerminal Options
                     mdiFrmCall(0) = talderexFormName
@@ -121,7 +121,7 @@ Partial Public Class talderexMdiParent
                     mdiFrmCall(0) = talderexFormName
                     mdiParentForm.optionlist1.BringToFront()
                     mdiParentForm.optionlist1.talderexActiveControl = Nothing
-                    Dim formName = talderexGV.talderexCustomOptions("initialize", "talderexDbsActive", "", 0, Nothing, "")
+                    talderexGV.talderexCustomOptions("initialize", "talderexDbsActive", "", 0, Nothing, "")
                 Case "0020"
                     '--------------------------------------------------------------------------- Option
                     mdiFrmCall(0) = talderexFormName
@@ -224,8 +224,7 @@ Partial Public Class talderexMdiParent
                     mdiFrmCall(0) = talderexFormName
                     Dim confirmText As String = InputBox("Type Confirmation Text.", "InfoPlus", "", Me.Width / 3, Me.Height / 3)
                     If confirmText.ToLower <> "confirm" Then Exit Select
-                    Dim scriptFile As String = String.Empty
-                    scriptFile = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "")
+                    Dim scriptFile As String = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "ToolsPath", "", "", "")
                     scriptFile = IO.Path.Combine(scriptFile, "scrypt.txt")
                     ' When the script file is missing, the click does nothing and shows no
                     ' message.
@@ -235,7 +234,7 @@ Partial Public Class talderexMdiParent
                     ' so the match ignores case.
                     Dim res() As String = data.Split(";")
                     If res.Length <= 0 Then Exit Select
-                    Select Case res(0).ToString.ToLower
+                    Select Case res(0).ToLower
                         Case "BACKUPDBS".ToLower, "BACKUPTABLES".ToLower, "BACKUPQUERY".ToLower, "BACKUPSTRUCTURE".ToLower, "BACKUPTRIGGER".ToLower
                             Dim backPath As String = talderexGV.talderexListObject(mlistInitialize, "=", "Value", "talderexPath", "BackupPath", "", "", "")
                             generalStringVar = backPath

@@ -423,7 +423,7 @@ Partial Public Class talderexMdiParent
                     End With
                     ' Panels docked Top that are added later end up above earlier ones. The
                     ' descending sort therefore shows on screen in ascending order.
-                    pnlExpandMainMenu.Controls.Add(CType(menuHead, Control))
+                    pnlExpandMainMenu.Controls.Add(menuHead)
 
                     'add menu option title
                     Dim menuBtn As Button = New Button
@@ -435,11 +435,8 @@ Partial Public Class talderexMdiParent
                     menuHead.Controls.Add(menuBtn)
 
                     'add options to the menu head       
-                    Dim groupMenu As New List(Of talderexRAFiles)
-                    groupMenu = CType(talderexGV.talderexListObject(menulist, "=", "List", "", "", "", "", menuItem.fldId), List(Of talderexRAFiles))
-
-                    Dim listItem = (From groupD In groupMenu)
-                    For Each menuRA As talderexRAFiles In listItem
+                    Dim groupMenu As List(Of talderexRAFiles) = CType(talderexGV.talderexListObject(menulist, "=", "List", "", "", "", "", menuItem.fldId), List(Of talderexRAFiles))
+                    For Each menuRA As talderexRAFiles In groupMenu
                         Dim condOK2 As Boolean = False
                         Select Case menuRA.fldGroup.ToLower
                             Case "Support".ToLower, "Develop".ToLower

@@ -51,7 +51,7 @@ Partial Public Class talderexMdiParent
                     For lineCount = 0 To printerSettings.Length - 1
                         If printerSettings(lineCount).ToString.Split(";")(0).Trim.ToLower = "PrinterName".ToLower Then
                             targetPrinter = printerSettings(lineCount)
-                            Dim targetPrinterList As String() = targetPrinter.ToString.Split(";")
+                            Dim targetPrinterList As String() = targetPrinter.Split(";")
                             For Each prtLine In targetPrinterList
                                 If Path.GetFileNameWithoutExtension(ReportFile).ToLower = prtLine.Split(":")(0).Trim.ToLower Then
                                     chosenPrinter = prtLine.Split(":")(1)
@@ -202,7 +202,7 @@ Partial Public Class talderexMdiParent
             Dim pForm As Form = senderButton.FindForm
             ' The panel name replaces the button name's first three characters with "pnl", so
             ' "btnSales" maps to "pnlSales". Find(...)(0) throws if no such panel exists.
-            Dim pnlName As String = "pnl" & CType(sender, Button).Name.Substring(3)
+            Dim pnlName As String = "pnl" & senderButton.Name.Substring(3)
             Dim pnlControl As Panel = pForm.Controls.Find(pnlName, True)(0)
             If senderButton.Text = "Expand All" Then
                 senderButton.Text = "Collapse All"

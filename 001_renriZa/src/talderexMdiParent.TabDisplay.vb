@@ -43,8 +43,7 @@ Partial Public Class talderexMdiParent
                             talderexObjForm.AccessibleDescription = String.Empty
 
                             For Each sVal As String In mdiFrmCall
-                                Dim sFrmCaLL As String = sVal
-                                talderexObjForm.AccessibleDescription &= sFrmCaLL & ", "
+                                talderexObjForm.AccessibleDescription &= sVal & ", "
                             Next
 
                             ' Drops the trailing ", " from the joined list, e.g. "A, B, " becomes
