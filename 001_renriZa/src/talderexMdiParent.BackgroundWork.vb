@@ -4,7 +4,7 @@ Imports System.Threading
 Partial Public Class talderexMdiParent
     Inherits System.Windows.Forms.Form
 
-#Region ":: talderexListObject"
+#Region ":: Status Strip"
     Public WithEvents tsbStatus As System.Windows.Forms.ToolStripStatusLabel
     Public WithEvents tsbPg As System.Windows.Forms.ToolStripProgressBar
     Public WithEvents pgText As System.Windows.Forms.ToolStripStatusLabel
@@ -37,7 +37,7 @@ Partial Public Class talderexMdiParent
 
                     Dim dbAccountsDefault As String
                     Dim talderexDbTools As New talderexDatabaseTools
-                    Dim spAccountsPost As String = Nothing
+                    Dim spPostSetting As String = Nothing
                     dbAccountsDefault = talderexGV.talderexListObject(renriZaVariables.dlistRalviria, "=", "Value", "0034", "", "TableDefaults", "", "")
                     ' Qualifies the defaults table with the database for the part before the first
                     ' underscore. For example "acc_defaults" becomes that database's name &
@@ -45,24 +45,24 @@ Partial Public Class talderexMdiParent
                     dbAccountsDefault = talderexGV.talderexDatabaseName(dbAccountsDefault.Split("_"c)(0), False, "") & "." & dbAccountsDefault
                     Select Case mdiFrmCall(0)
                         Case "0030"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Accounts Bulk Post SP'", False)
+                            spPostSetting = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Accounts Bulk Post SP'", False)
                             ' Only the exact text "ENABLE" selects the stored procedure path. Any
                             ' other value, including Nothing, runs the in-code posting method.
-                            If spAccountsPost = "ENABLE" Then
+                            If spPostSetting = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spAccountsPost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 tolog = talderexClassObject.GetMethod("bulkPostingAccounts").Invoke(talderexObject, Nothing)
                             End If
                         Case "0031"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Inventory Bulk Post SP'", False)
-                            If spAccountsPost = "ENABLE" Then
+                            spPostSetting = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Inventory Bulk Post SP'", False)
+                            If spPostSetting = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spInventoryPost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 tolog = talderexClassObject.GetMethod("bulkPostingInventory").Invoke(talderexObject, Nothing)
                             End If
                         Case "0035" 'Trial Balancing
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
-                            If spAccountsPost = "ENABLE" Then
+                            spPostSetting = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Trial Balance Post SP'", False)
+                            If spPostSetting = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spTrialPost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 ' Unlike the other in-code postings, trial balancing receives
@@ -70,24 +70,24 @@ Partial Public Class talderexMdiParent
                                 tolog = talderexClassObject.GetMethod("trialPostingAccounts").Invoke(talderexObject, {generalStringVar})
                             End If
                         Case "6801"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Textile Bulk Post SP'", False)
-                            If spAccountsPost = "ENABLE" Then
+                            spPostSetting = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Textile Bulk Post SP'", False)
+                            If spPostSetting = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spTextilePost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 tolog = talderexClassObject.GetMethod("bulkPostingBooking").Invoke(talderexObject, Nothing)
                             End If
                         Case "SR01"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Serial Bulk Post SP'", False)
-                            If spAccountsPost = "ENABLE" Then
+                            spPostSetting = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Serial Bulk Post SP'", False)
+                            If spPostSetting = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spSerialPost").Invoke(talderexObject, {"pcurrent"})
                             Else
                                 tolog = talderexClassObject.GetMethod("bulkPostingSerial").Invoke(talderexObject, Nothing)
                             End If
                         Case "J001"
-                            spAccountsPost = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Service Bulk Post SP'", False)
+                            spPostSetting = talderexDbTools.talderexScalarDataValue("fldvalue", dbAccountsDefault, "fldgroup = '0034' AND flddescription = 'Service Bulk Post SP'", False)
                             ' This job has no in-code method. When the setting is not "ENABLE",
                             ' nothing runs and the result stays empty.
-                            If spAccountsPost = "ENABLE" Then
+                            If spPostSetting = "ENABLE" Then
                                 tolog = talderexClassObject.GetMethod("spServicePost").Invoke(talderexObject, {"pcurrent"})
                             End If
                     End Select
