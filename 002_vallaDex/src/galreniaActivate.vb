@@ -358,7 +358,7 @@ Public Class galreniaActivate
     ''' <summary>
     ''' Marks the link visited. The Click handler does the actual work.
     ''' </summary>
-    Private Sub LLblUpdate_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LLblActivateServer.LinkClicked
+    Private Sub LLblActivateServer_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LLblActivateServer.LinkClicked
         Try
             e.Link.Visited = True
         Catch ex As Exception
