@@ -160,13 +160,13 @@ Public Class renriZaVariables
     End Property
 
     ''' <summary>
-    ''' The path of a settings file. Activation files are named by side (a: 1 client, 2 server) and
-    ''' kind (b: 1 current, 2 path), e.g. server_path.talderex.
+    ''' The path of a settings file. Activation files are named by side (1 client, 2 server) and
+    ''' kind (1 current, 2 path), e.g. server_path.talderex.
     ''' </summary>
-    Public Function talderexFileName(ByVal fileType As String, ByVal a As Integer, ByVal b As Integer, ByVal ext As String, ByVal x As String) As String
+    Public Function talderexFileName(ByVal fileType As String, ByVal side As Integer, ByVal kind As Integer, ByVal ext As String, ByVal x As String) As String
         Select Case fileType.ToLower
             Case "activate", "activateoffline"
-                Dim name As String = If(a = 1, "client", "server") & "_" & If(b = 1, "current", "path") & "." & ext
+                Dim name As String = If(side = 1, "client", "server") & "_" & If(kind = 1, "current", "path") & "." & ext
                 If fileType.ToLower = "activateoffline" Then name = "offline_" & name
                 Return Path.Combine(settingsPath, name)
         End Select
